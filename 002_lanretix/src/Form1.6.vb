@@ -48,8 +48,10 @@ Partial Public Class Form1
         Dim idDokumentu As Integer
         Dim tmp As Integer
 
-        sod = CInt(ev.PageSettings.PrintableArea.Width - 40)
-        sdo = CInt(ev.PageSettings.PrintableArea.Height - 40)
+        ' Mono leaves PrintableArea empty; the page's bounds stand in for it there.
+        Dim obszar As RectangleF = If(ev.PageSettings.PrintableArea.IsEmpty, ev.PageBounds, ev.PageSettings.PrintableArea)
+        sod = CInt(obszar.Width - 40)
+        sdo = CInt(obszar.Height - 40)
 
         ' On a printable width of 750 units or less, every column moves 10 units left. The last
         ' item column also narrows by 4 (tmp), so the table fits.

@@ -63,6 +63,40 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
+    ''' The licence check: lic, or when it is empty the value "licencja" under the program's
+    ''' registry key, decoded by passdecodelic into "NIPs;name;number;expiry date (yyyy-MM-dd)". Only
+    ''' a licence that decodes and has not run out sets oknip, licnazwa, Licencja_Numer and
+    ''' Data_Waznosci_Hasla; otherwise the defaults stay and the program runs as WERSJA DEMO.
+    ''' pokaz shows the reason of a refusal.
+    ''' </summary>
+    Public Sub ReadLicense(ByVal lic As String, ByVal pokaz As Boolean)
+        Dim pola() As String
+        Dim powod As String
+        Dim waznosc As Date
+        If String.IsNullOrEmpty(lic) Then lic = konfiguracja.ReadRegKey(False, "SOFTWARE\\RALSAZA\\SGTW", "licencja", "").Trim
+        Try
+            pola = konfiguracja.passdecodelic(lic).Split(";"c)
+            If pola.Length <> 4 Then
+                powod = "Brak licencji programu."
+            Else
+                waznosc = Date.ParseExact(pola(3).Trim, "yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture)
+                If waznosc < Date.Today Then
+                    powod = "Licencja programu wygasła " & pola(3).Trim
+                Else
+                    Licencja_Numer = CInt(pola(2))
+                    oknip = pola(0).Trim
+                    licnazwa = pola(1).Trim
+                    Data_Waznosci_Hasla = waznosc
+                    Exit Sub
+                End If
+            End If
+        Catch ex As Exception
+            powod = "Nieprawidłowa licencja programu."
+        End Try
+        If pokaz Then blad(powod, Nothing, Nothing, Nothing)
+    End Sub
+
+    ''' <summary>
     ''' Fills the warehouse combo and then loads the active users. pdm is only checked for being
     ''' blank; the query does not use it. Returns False on a blank pdm or a failed read.
     ''' </summary>
