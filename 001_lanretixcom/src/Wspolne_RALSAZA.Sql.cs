@@ -29,7 +29,15 @@ namespace lanretix_com
                     blad(opis_bledu, ex, mycon, db);
                 return false;
             }
-            tabela.Reset();
+            // A table bound to a grid keeps its columns when the new ones are the same, so the grid
+            // only sees its rows replaced.
+            bool ten_sam_uklad = tabela.Columns.Count == wynik.Columns.Count;
+            for (int i = 0; ten_sam_uklad && i < wynik.Columns.Count; i++)
+                ten_sam_uklad = tabela.Columns[i].ColumnName == wynik.Columns[i].ColumnName && tabela.Columns[i].DataType == wynik.Columns[i].DataType;
+            if (ten_sam_uklad)
+                tabela.Clear();
+            else
+                tabela.Reset();
             tabela.Merge(wynik);
             return true;
         }
