@@ -149,7 +149,7 @@ Partial Public Class Form1
                     If Przerwa Then Grosze = " zero " + strgr Else Grosze = "zero" + strgr
                 End If
             End If
-            If Zlotowki <> "" Then
+            If Val(Zlotowki) <> 0 Then
                 Dim ilosc As Object = 1
                 Do While Zlotowki <> ""
                     Dim lSetka As Object = ""
