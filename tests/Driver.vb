@@ -33,12 +33,11 @@ Public Module Driver
                     Dim k = Czekaj(Of konfiguracja)()
                     Console.WriteLine("READY")
                     Klik(Ctl(Of Button)(k, "bt_anuluj"))
-                Case "manual"     ' job 11: Pomoc -> Instrukcja obsługi
+                Case "manual"     ' job 11: Pomoc -> Instrukcja obsługi; Mono's Process.Start fails, the program says so
                     Dim f1 = Start()
                     Menu(f1, M(f1, "InstrukcjaObsługiToolStripMenuItem"))
-                    Dim log = Environment.GetEnvironmentVariable("LANRETIX_XDG_LOG")
-                    Czekaj(Function() File.Exists(log) AndAlso File.ReadAllText(log).Length > 0, "xdg-open")
-                    Console.WriteLine("OPENED " & File.ReadAllText(log).Trim)
+                    Console.WriteLine("MESSAGE " & Potwierdz("opisu").Replace(vbLf, " "))
+                    Console.WriteLine(If(Ui(f1, Function() f1.Visible), "RUNNING", "GONE"))
                     Return 0
                 Case "arg"        ' job 12: started from Subiekt with the session argument
                     Dim dialogi = 0

@@ -230,15 +230,20 @@ Public Module H
         Return Tabela(sql, baza).Rows(0)(0)
     End Function
 
-    ' The text (pdftotext) of a PDF that cups-pdf wrote after przed was taken and that holds znak.
+    ' The text of a PDF (poppler's pdftotext).
+    Public Function PdfTekst(plik As String) As String
+        Dim p = Process.Start(New ProcessStartInfo("pdftotext", "-layout """ & plik & """ -") With {
+            .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True, .StandardOutputEncoding = Text.Encoding.UTF8})
+        Dim tekst = p.StandardOutput.ReadToEnd
+        p.WaitForExit()
+        Return tekst
+    End Function
+    ' The text of a PDF that cups-pdf wrote after przed was taken and that holds znak.
     Public Function NowyPdf(przed As String(), znak As String) As String
         Dim tekst As String = ""
         Czekaj(Function()
                    For Each plik In Directory.GetFiles(PdfDir, "*.pdf").Except(przed)
-                       Dim p = Process.Start(New ProcessStartInfo("pdftotext", "-layout """ & plik & """ -") With {
-                           .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True, .StandardOutputEncoding = Text.Encoding.UTF8})
-                       tekst = p.StandardOutput.ReadToEnd
-                       p.WaitForExit()
+                       tekst = PdfTekst(plik)
                        If tekst.Contains(znak) Then Return True
                    Next
                    Thread.Sleep(400)

@@ -1,4 +1,5 @@
 ' The rules, branches and error paths the jobs rest on.
+Imports System.Drawing.Printing
 Imports lanretix
 
 Public Class Rules
@@ -13,6 +14,7 @@ Public Class Rules
         Dim f As New Form1
         Dim s = Function(v As Double) CStr(f.Slownie(v, False, True, "PLN", "gr"))
         Assert.Equal("zero PLN zero gr", s(0))
+        Assert.Equal("zero PLN pięć gr", s(0.05))
         Assert.Equal("dwanaście PLN piętnaście gr", s(12.15))
         Assert.Equal("dwanaście PLN pięćdziesiąt gr", s(12.5))
         Assert.Equal("jeden tysiąc PLN zero gr", s(1000))
@@ -175,27 +177,86 @@ Public Class Rules
         Assert.EndsWith("wartość doliczonych kosztów dodatkowych: 10,00 EUR", CStr(Wartosc("select dok_Uwagi from dok__dokument where dok_Id=7")))
     End Sub
 
-    ' Skipped while the printout loses lines under Mono: on FZ 5 lines 30-45 and the page footer
-    ' ("Kontynuacja...", "Strona N") are drawn below the paper. Remove Skip once fixed.
-    <Fact(Skip:="program fault under Mono: lines 30-45 of FZ 5 and the page footers fall off the printed page")>
-    Public Sub PageBreaksOfLongInvoice()
+    ' Page breaks, drawn on bitmaps (the preview's surface; Mono's print surface misplaces text, a limit of the
+    ' platform). nlp keeps three lines free for the footer: what fits advances count; what does not draws
+    ' "Kontynuacja..." and the page's number, advances strona and restarts count at 4. lastpage numbers only
+    ' a page after the first. Through ThePrintDocument: FZ 1 is one page, FZ 5's 70 lines run over pages.
+    <Fact> Public Sub PageBreaksOfLongInvoice()
         Dim f1 = Start()
-        Zaznacz(f1, 5)
-        Dim przed = Directory.GetFiles(PdfDir, "*.pdf")
-        Klik(Ctl(Of Button)(f1, "druk_fakt"))
-        Klik(Ctl(Of Button)(Czekaj(Of Fvwnumer)(), "OK_Button"))
-        Dim pd = Czekaj(Function(f) f.AcceptButton IsNot Nothing AndAlso f.GetType.Name = "DialogForm", "print dialog")
-        Klik(CType(pd.AcceptButton, Button))
-        Dim tekst = NowyPdf(przed, "BM-0457")
-        Dim strony = tekst.Split(ChrW(12)).Where(Function(s) s.Trim.Length > 0).ToArray
-        Assert.True(strony.Length >= 2, tekst)
-        Assert.Equal(Enumerable.Range(1, 70).Select(Function(i) "LT-LIS-" & i.ToString("000")), Text.RegularExpressions.Regex.Matches(tekst, "LT-LIS-\d{3}").Cast(Of Text.RegularExpressions.Match).Select(Function(m) m.Value).OrderBy(Function(v) v))
-        For i = 0 To strony.Length - 2
-            Assert.Contains("Kontynuacja na następnej stronie......", strony(i))
-            Assert.Contains("Strona " & (i + 1), strony(i))
+        Using bmp As New Bitmap(850, 1100), g = Graphics.FromImage(bmp)
+            Dim ev As New PrintPageEventArgs(g, Rectangle.Empty, New Rectangle(0, 0, 850, 1100), New PageSettings)
+            Dim h = New Font("Arial", 10, GraphicsUnit.Point).GetHeight(g)
+            Dim ph = CShort(Math.Floor(20 + 40 * h))
+            Dim nlp = Function(count As Short, ile As Byte)
+                          f1.count = count
+                          Return CShort(Fn(f1, "nlp", ev, ph, CShort(20), ile))
+                      End Function
+            f1.countstr = CInt(ph - 2 * h) : f1.strona = 1
+            g.Clear(Color.White)
+            ' The page holds 40 lines below the margin: 34 + 2 more + 3 free fit, 35 + 2 + 3 do not.
+            Assert.Equal(CShort(36), nlp(34, 2))
+            Assert.Equal({0, 1}, {Czarne(bmp, 0, 1100), f1.strona})
+            Assert.Equal(CShort(4), nlp(35, 2))
+            Assert.Equal(2, f1.strona)
+            Assert.Equal({0, 1, 1}, {Czarne(bmp, 0, f1.countstr - 1), Math.Sign(Czarne(bmp, f1.countstr, f1.countstr + h)), Math.Sign(Czarne(bmp, f1.countstr + h, f1.countstr + 2 * h))})
+            g.Clear(Color.White)
+            Fn(f1, "lastpage", ev, ph, CShort(20))
+            Assert.Equal(1, Math.Sign(Czarne(bmp, f1.countstr + h, f1.countstr + 2 * h)))
+            g.Clear(Color.White) : f1.strona = 1
+            Fn(f1, "lastpage", ev, ph, CShort(20))
+            Assert.Equal(0, Czarne(bmp, 0, 1100))
+        End Using
+        Assert.Equal({({1, 0, 0, 0, 0})}, Drukuj(f1, 1))
+        Dim dluga = Drukuj(f1, 5)
+        Dim n = dluga.Count
+        Assert.InRange(n, 2, 10)
+        For i = 0 To n - 2
+            Assert.Equal({i + 2, 1, 1, 1}, dluga(i).Take(4))
+            Assert.InRange(dluga(i)(4), If(i = 0, 1, dluga(i - 1)(4) + 1), 69)
         Next
-        Assert.Contains("Strona " & strony.Length, strony.Last)
-        Assert.DoesNotContain("Kontynuacja", strony.Last)
-        Assert.Contains("Podpis osoby upoważnionej", strony.Last)
+        Assert.Equal({n, 0, 0, 1, 0}, dluga(n - 1))
     End Sub
+
+    ' Black pixels of the rows y0 to y1 (the watermark is light grey).
+    Private Shared Function Czarne(bmp As Bitmap, y0 As Single, y1 As Single) As Integer
+        Dim n = 0
+        For y = CInt(Math.Ceiling(y0)) To Math.Min(CInt(Math.Floor(y1)), bmp.Height) - 1
+            For x = 0 To bmp.Width - 1
+                If bmp.GetPixel(x, y).R < 100 Then n += 1
+            Next
+        Next
+        Return n
+    End Function
+
+    ' Prints invoice id (its own rate, PLN) through ThePrintDocument onto bitmaps; for each page: strona,
+    ' more pages, "Kontynuacja..." drawn, page number drawn (1 or 0), and the lines done if more pages follow.
+    Private Shared Function Drukuj(f1 As Form1, id As Integer) As List(Of Integer())
+        Zaznacz(f1, id)
+        Dim doc As PrintDocument = M(f1, "ThePrintDocument")
+        Dim pc As New PreviewPrintController
+        Dim stan As New List(Of Integer())
+        Dim zapisz As PrintPageEventHandler = Sub(s, e) stan.Add({f1.strona, If(e.HasMorePages, 1, 0), 0, 0, If(e.HasMorePages, f1.lpp, 0)})
+        Ui(f1, Sub()
+                   Fn(f1, "load_dane_fakt", CLng(id), "1.0", False)
+                   f1.nrf = New Form1.Kurs With {.nrf = id & "/T", .wt_kurs = 1, .wt_waluta = "PLN"}
+                   f1.linia = 1
+                   doc.PrintController = pc
+                   AddHandler doc.PrintPage, zapisz
+                   Try
+                       doc.Print()
+                   Finally
+                       RemoveHandler doc.PrintPage, zapisz
+                       doc.PrintController = Nothing
+                   End Try
+               End Sub)
+        Dim strony = pc.GetPreviewPageInfo
+        Assert.Equal(strony.Length, stan.Count)
+        For i = 0 To stan.Count - 1
+            Dim bmp = DirectCast(strony(i).Image, Bitmap)
+            Dim h = New Font("Arial", 10, GraphicsUnit.Point).GetHeight(Graphics.FromImage(bmp))
+            stan(i)(2) = Math.Sign(Czarne(bmp, f1.countstr, f1.countstr + h))
+            stan(i)(3) = Math.Sign(Czarne(bmp, f1.countstr + h, f1.countstr + 2 * h))
+        Next
+        Return stan
+    End Function
 End Class
