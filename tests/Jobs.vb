@@ -79,6 +79,16 @@ Public Class Jobs
 
     <Fact> Public Sub Job04_Print()
         Dim f1 = Start()
+        ' A preview first, closed once its pages are made: the print after it must still reach the printer.
+        Zaznacz(f1, 5)
+        Dim doc As Printing.PrintDocument = M(f1, "ThePrintDocument"), koniec = False
+        Ui(f1, Sub() AddHandler doc.EndPrint, Sub(s, e) koniec = True)
+        Menu(f1, M(f1, "mnu_preview"))
+        Klik(Ctl(Of Button)(Czekaj(Of Fvwnumer)(), "OK_Button"))
+        Dim pv = Czekaj(Of PrintPreviewDialog)()
+        Czekaj(Function() koniec, "preview pages")
+        Ui(pv, Sub() pv.Close())
+        Czekaj(Function() Not Otwarta(Of PrintPreviewDialog)(), "preview closed")
         Zaznacz(f1, 1)
         Dim przed = Directory.GetFiles(PdfDir, "*.pdf")
         Klik(Ctl(Of Button)(f1, "druk_fakt"))

@@ -126,7 +126,9 @@ Partial Public Class Form1
                     dr.Visible = False
                     dr.Width = 900
                     dr.Height = 700
+                    Dim pc = ThePrintDocument.PrintController
                     dr.ShowDialog()
+                    ThePrintDocument.PrintController = pc
                 Catch ex2 As Exception
                     MsgBox("Nie udało się zainicjować wydruku. Opis błędu: " + ex2.Message.ToString)
                 End Try
