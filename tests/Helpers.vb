@@ -112,6 +112,22 @@ Public Module H
                End Sub)
     End Sub
 
+    ' Dane → Podgląd wydruku on invoice id, OK in the number dialog; waits until the preview has made its pages.
+    Public Function Podglad(f1 As Form1, id As Integer) As (Okno As PrintPreviewDialog, Strony As Integer)
+        Zaznacz(f1, id)
+        Dim doc As Printing.PrintDocument = M(f1, "ThePrintDocument")
+        Dim strony = 0, koniec = False
+        Ui(f1, Sub()
+                   AddHandler doc.PrintPage, Sub(s, e) strony += 1
+                   AddHandler doc.EndPrint, Sub(s, e) koniec = True
+               End Sub)
+        Menu(f1, M(f1, "mnu_preview"))
+        Klik(Ctl(Of Button)(Czekaj(Of Fvwnumer)(), "OK_Button"))
+        Dim okno = Czekaj(Of PrintPreviewDialog)()
+        Czekaj(Function() koniec, "pages rendered")
+        Return (okno, strony)
+    End Function
+
     ' Closes what this test left open (never the company or login dialog: their Cancel ends the process).
     Public Sub Zamknij()
         Dim sw = Stopwatch.StartNew

@@ -80,13 +80,7 @@ Public Class Jobs
     <Fact> Public Sub Job04_Print()
         Dim f1 = Start()
         ' A preview first, closed once its pages are made: the print after it must still reach the printer.
-        Zaznacz(f1, 5)
-        Dim doc As Printing.PrintDocument = M(f1, "ThePrintDocument"), koniec = False
-        Ui(f1, Sub() AddHandler doc.EndPrint, Sub(s, e) koniec = True)
-        Menu(f1, M(f1, "mnu_preview"))
-        Klik(Ctl(Of Button)(Czekaj(Of Fvwnumer)(), "OK_Button"))
-        Dim pv = Czekaj(Of PrintPreviewDialog)()
-        Czekaj(Function() koniec, "preview pages")
+        Dim pv = Podglad(f1, 5).Okno
         Ui(pv, Sub() pv.Close())
         Czekaj(Function() Not Otwarta(Of PrintPreviewDialog)(), "preview closed")
         Zaznacz(f1, 1)
@@ -109,18 +103,7 @@ Public Class Jobs
     End Sub
 
     <Fact> Public Sub Job05_Preview()
-        Dim f1 = Start()
-        Zaznacz(f1, 5)
-        Dim doc As Printing.PrintDocument = M(f1, "ThePrintDocument")
-        Dim strony = 0, koniec = False
-        Ui(f1, Sub()
-                   AddHandler doc.PrintPage, Sub(s, e) strony += 1
-                   AddHandler doc.EndPrint, Sub(s, e) koniec = True
-               End Sub)
-        Menu(f1, M(f1, "mnu_preview"))
-        Klik(Ctl(Of Button)(Czekaj(Of Fvwnumer)(), "OK_Button"))
-        Czekaj(Of PrintPreviewDialog)()
-        Czekaj(Function() koniec, "pages rendered")
+        Dim strony = Podglad(Start(), 5).Strony
         Assert.True(strony >= 2, strony & " pages")
     End Sub
 
