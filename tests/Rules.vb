@@ -118,6 +118,7 @@ Public Class Rules
             ' dok_Typ 5 (correction): the header rescaled from its own rate.
             Assert.True(wczytaj(8, "4.0000", True))
             Assert.Equal(Math.Round(naglowek(8)(0) / 4.3012 * 4, 2), CDbl(Form1.dokument.Rows(0)("dok_WartNetto")), 2)
+            Assert.Equal(23.0, CDbl(Form1.pozycje.Rows(0)("ob_VatProc")))
             ' dok_Podtyp 2: lines from the final view.
             Assert.True(wczytaj(4, "1.0", False))
             Assert.Equal(5, Form1.pozycje.Rows.Count)

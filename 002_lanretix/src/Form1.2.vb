@@ -117,15 +117,16 @@ Partial Public Class Form1
                     End If
                 Else
                     If sprzcen Then
-                        ' With dok_typ other than 1, the stored values are converted by
-                        ' /kurs2*kurs. In this variant VAT is recomputed from the converted net.
+                        ' With dok_typ other than 1, the stored amounts are converted by
+                        ' /kurs2*kurs; the VAT rate is kept. In this variant VAT is recomputed
+                        ' from the converted net.
                         sqltxt = "SELECT ob_znak, ob_Ilosc, ob_Jm, ROUND (ROUND (ob_WartNetto/" & kurs2 & "*" & kurs & ",2)*ob_VatProc/100,2) AS ob_WartVat, ROUND (ob_Cenanetto/" & kurs2 & "*" & kurs & ",2) AS 'ob_Cenanetto', "
-                        sqltxt = sqltxt & "ROUND (ob_WartNetto/" & kurs2 & "*" & kurs & ",2) as ob_WartNetto, ROUND (ob_VatProc/" & kurs2 & "*" & kurs & ",2) as ob_VatProc, ob_Rabat, "
+                        sqltxt = sqltxt & "ROUND (ob_WartNetto/" & kurs2 & "*" & kurs & ",2) as ob_WartNetto, ob_VatProc, ob_Rabat, "
                         sqltxt = sqltxt & "ISNULL (tw_symbol,'') as tw_symbol, LEFT (LTRIM (RTRIM (ISNULL (tw_nazwa, REPLACE (REPLACE (ob_opis, CHAR (13),' '), char (10),' ')))),40) as tw_nazwa, ISNULL (tw_PKWiU,'') as tw_PKWiU, ISNULL (tw_SWW,'') as tw_SWW, vat_symbol "
                         sqltxt = sqltxt & "FROM dok_pozycja INNER JOIN sl_stawkavat ON ob_vatid=vat_id LEFT JOIN tw__towar ON ob_TowId=tw_id WHERE ob_Dokhanid=" & id.ToString.Trim
                     Else
                         sqltxt = "SELECT ob_znak, ob_Ilosc, ob_Jm, ROUND (ob_WartVat/" & kurs2 & "*" & kurs & ",2) AS ob_WartVat, ROUND (ob_Cenanetto/" & kurs2 & "*" & kurs & ",2) AS 'ob_Cenanetto', "
-                        sqltxt = sqltxt & "ROUND (ob_WartNetto/" & kurs2 & "*" & kurs & ",2) as ob_WartNetto, ROUND (ob_VatProc/" & kurs2 & "*" & kurs & ",2) as ob_VatProc, ob_Rabat, "
+                        sqltxt = sqltxt & "ROUND (ob_WartNetto/" & kurs2 & "*" & kurs & ",2) as ob_WartNetto, ob_VatProc, ob_Rabat, "
                         sqltxt = sqltxt & "ISNULL (tw_symbol,'') as tw_symbol, LEFT (LTRIM (RTRIM (ISNULL (tw_nazwa, REPLACE (REPLACE (ob_opis, CHAR (13),' '), char (10),' ')))),40) as tw_nazwa, ISNULL (tw_PKWiU,'') as tw_PKWiU, ISNULL (tw_SWW,'') as tw_SWW, vat_symbol "
                         sqltxt = sqltxt & "FROM dok_pozycja INNER JOIN sl_stawkavat ON ob_vatid=vat_id LEFT JOIN tw__towar ON ob_TowId=tw_id WHERE ob_Dokhanid=" & id.ToString.Trim
                     End If
