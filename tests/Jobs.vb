@@ -79,8 +79,9 @@ Public Class Jobs
 
     <Fact> Public Sub Job04_Print()
         Dim f1 = Start()
-        ' A preview first, closed once its pages are made: the print after it must still reach the printer.
-        Dim pv = Podglad(f1, 5).Okno
+        ' A preview of the same invoice first, closed once its pages are made: the print after it must still
+        ' reach the printer, and what the print saves is what the dialog offers next.
+        Dim pv = Podglad(f1, 1).Okno
         Ui(pv, Sub() pv.Close())
         Czekaj(Function() Not Otwarta(Of PrintPreviewDialog)(), "preview closed")
         Zaznacz(f1, 1)
@@ -94,6 +95,7 @@ Public Class Jobs
         NowyPdf(przed, "RE-00017")
         Dim uwagi = CStr(Wartosc("select dok_Uwagi from dok__dokument where dok_Id=1"))
         Assert.StartsWith("Faktura wewnętrzna: WNT 4/T | Kurs: 4.4000 | Data: " & Now.Year & "-01-06 | Bank: Narodowy Bank Polski | ", uwagi)
+        Assert.Single(Text.RegularExpressions.Regex.Matches(uwagi, "Faktura wewnętrzna:"))
         ' Next time the dialog offers what was saved.
         Klik(Ctl(Of Button)(f1, "druk_fakt"))
         fv = Czekaj(Of Fvwnumer)()

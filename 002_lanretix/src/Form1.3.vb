@@ -183,12 +183,13 @@ Partial Public Class Form1
                 Dim st As String
                 Dim uwagi As String
                 ' These keys and the " | " separators must match what podziel_opis reads back. The
-                ' previous notes are appended only when a table name is set.
+                ' previous notes are appended only when a table name is set, and only when they
+                ' are not notes saved here before: of those only the extra description is kept.
                 uwagi = "Faktura wewnętrzna: " + fn_nrfw.nrf + _
                         " | Kurs: " + fn_nrfw.wt_kursstr + _
                         " | Data: " + fn_nrfw.data + " | " + _
                         IIf(fn_nrfw.bank.Length > 0, "Bank: " + fn_nrfw.bank + " | ", "") + _
-                        IIf(fn_nrfw.tbl.Length > 0, "Tabela: " + fn_nrfw.tbl + " | " + org_opis.Replace("'", ""), "") + _
+                        IIf(fn_nrfw.tbl.Length > 0, "Tabela: " + fn_nrfw.tbl + " | " + IIf(org_opis.StartsWith("Faktura wewnętrzna: "), "", org_opis.Replace("'", "")), "") + _
                         IIf(nrdp.opis.Length > 0, nrdp.opis.Replace("'", """"), "")
                 st = "UPDATE dok__dokument SET dok_Uwagi=@uwagi where dok_id=@id"
 
