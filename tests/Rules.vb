@@ -218,6 +218,20 @@ Public Class Rules
         Assert.Equal({n, 0, 0, 1, 0}, dluga(n - 1))
     End Sub
 
+    ' GetLineText wraps the names and the amount in words on the printout: a blank line stays with the text
+    ' after it, and a word wider than the line stands alone on its own line.
+    <Fact> Public Sub LineWrapKeepsBlankLinesAndLongWords()
+        Dim f As New Form1
+        Dim g = Graphics.FromImage(New Bitmap(10, 10)), font As New Font("Arial", 10, GraphicsUnit.Point)
+        Dim ev As New PrintPageEventArgs(g, Rectangle.Empty, Rectangle.Empty, New PageSettings)
+        Assert.Equal("Müller" & vbCrLf & vbCrLf & "Maschinenbau", f.GetLineText("Müller" & vbCrLf & vbCrLf & "Maschinenbau", font, 300, ev))
+        Dim dlugie = New String("W"c, 60), wynik As String = Nothing
+        Dim th As New Thread(Sub() wynik = f.GetLineText("Firma " & dlugie & " GmbH", font, 300, ev)) With {.IsBackground = True}
+        th.Start()
+        Assert.True(th.Join(10000), "a word wider than the line is wrapped for ever")
+        Assert.Equal("Firma" & vbCrLf & dlugie & vbCrLf & "GmbH", wynik)
+    End Sub
+
     ' Black pixels of the rows y0 to y1 (the watermark is light grey).
     Private Shared Function Czarne(bmp As Bitmap, y0 As Single, y1 As Single) As Integer
         Dim n = 0

@@ -194,10 +194,10 @@ Partial Public Class Form1
             countstr = CInt(sdo - 2 * TheFont.GetHeight(ev.Graphics))
             st = srNaglowek.ReadLine()
 
-            ' ReadLine gives Nothing at the end of the text, but VB's = and <> treat Nothing and
-            ' "" as equal. So this loop also stops at the first blank line, and any text after a
-            ' blank line is never drawn. The same holds for every ReadLine loop below.
-            While st <> vbNullString
+            ' ReadLine gives Nothing at the end of the text. VB's = and <> treat Nothing and "" as
+            ' equal, so IsNot is used: a blank line is drawn as an empty line and the text after
+            ' it follows. The same holds for every ReadLine loop below.
+            While st IsNot Nothing
                 linetop = y + count * intFontHeight
                 count += CShort(1)
                 ev.Graphics.DrawString(st, TheFont, FontColor, x, linetop, New StringFormat)
@@ -284,7 +284,7 @@ Partial Public Class Form1
 
             st = sr.ReadLine
             count = 12
-            While st <> vbNullString
+            While st IsNot Nothing
                 ev.Graphics.DrawString(st, TheFont, FontColor, lewy, y + count * intFontHeight, New StringFormat)
                 count += CShort(1)
                 st = sr.ReadLine
@@ -310,7 +310,7 @@ Partial Public Class Form1
             sr = New StringReader(z1)
             st = sr.ReadLine
             count = 12
-            While st <> vbNullString
+            While st IsNot Nothing
                 ev.Graphics.DrawString(st, TheFont, FontColor, prawy, y + count * intFontHeight, New StringFormat)
                 count += CShort(1)
                 st = sr.ReadLine
@@ -713,7 +713,7 @@ Partial Public Class Form1
             sr = New StringReader(z1)
 
             st = sr.ReadLine
-            While st <> vbNullString
+            While st IsNot Nothing
                 ev.Graphics.DrawString(st, fs9, FontColor, 449 - c1, y + count * intFontHeight, New StringFormat)
                 count += CShort(1)
                 st = sr.ReadLine

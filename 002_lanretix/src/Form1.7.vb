@@ -186,13 +186,15 @@ Partial Public Class Form1
         _line = ""
         word = ""
         GetNextWord(_word, True)
-        While _word <> Nothing
+        While _word IsNot Nothing
             word = GetNextWord(_word)
-            While ev.Graphics.MeasureString(_line + word, font).Width < Size And word <> ""
+            ' An empty line takes its first word even when that word is wider than Size, so
+            ' such a word stands alone on its line instead of being read again for ever.
+            While (ev.Graphics.MeasureString(_line + word, font).Width < Size Or _line = "") And word <> ""
                 _line += word
                 word = GetNextWord(_word)
             End While
-            If ev.Graphics.MeasureString(_line + word, font).Width > Size Then
+            If ev.Graphics.MeasureString(_line + word, font).Width > Size And word <> "" Then
                 ' Rewinds so the overflowing word starts the next line.
                 GetNextWord(_word, False, True)
                 s += _line.Trim & vbNewLine
