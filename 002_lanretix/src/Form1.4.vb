@@ -246,7 +246,7 @@ Partial Public Class Form1
                                 ' ob_znak sets the sign of the quantity, VAT and net value. The
                                 ' unit price in G is written without it.
                                 arkusz1.Range("E" & dolina).Value = rk_dokument("ob_ilosc") * rk_dokument("ob_znak")
-                                arkusz1.Range("E" & dolina).NumberFormat = "#####0,000"
+                                arkusz1.Range("E" & dolina).NumberFormat = "#####0.000"
                                 arkusz1.Range("F" & dolina).Value = rk_dokument("ob_jm")
                                 ' When vatwal is set and the net price is zero but the net value
                                 ' is not, the price is rebuilt from value over quantity, rounded
@@ -258,20 +258,20 @@ Partial Public Class Form1
                                 Else
                                     arkusz1.Range("G" & dolina).Value = "Demo"
                                 End If
-                                arkusz1.Range("G" & dolina).NumberFormat = "# ### ### ##0,00"
+                                arkusz1.Range("G" & dolina).NumberFormat = "# ### ### ##0.00"
                                 arkusz1.Range("H" & dolina).Value = rk_dokument("vat_symbol")
                                 If demo = False Then
                                     arkusz1.Range("I" & dolina).Value = rk_dokument("ob_WartVat") * rk_dokument("ob_znak")
                                 Else
                                     arkusz1.Range("I" & dolina).Value = "Demo"
                                 End If
-                                arkusz1.Range("I" & dolina).NumberFormat = "# ### ### ##0,00"
+                                arkusz1.Range("I" & dolina).NumberFormat = "# ### ### ##0.00"
                                 If demo = False Then
                                     arkusz1.Range("J" & dolina).Value = rk_dokument("ob_WartNetto") * rk_dokument("ob_znak")
                                 Else
                                     arkusz1.Range("J" & dolina).Value = "Demo"
                                 End If
-                                arkusz1.Range("J" & dolina).NumberFormat = "# ### ### ##0,00"
+                                arkusz1.Range("J" & dolina).NumberFormat = "# ### ### ##0.00"
                                 ' The top border is added only once linia exceeds 21.
                                 If linia > 21 Then
                                     arkusz1.Range("A" & dolina & ":K" & dolina).Borders(8).Weight = 2
@@ -317,7 +317,7 @@ Partial Public Class Form1
                                 arkusz1.Range("D" & dolina).Value = rk_dokument("vt_wartnetto")
                                 arkusz1.Range("F" & dolina).Value = rk_dokument("vt_wartvat")
                                 arkusz1.Range("H" & dolina).Value = rk_dokument("vt_wartbrutto")
-                                arkusz1.Range("D" & dolina & ":I" & dolina).NumberFormat = "### ### ### ##0,00"
+                                arkusz1.Range("D" & dolina & ":I" & dolina).NumberFormat = "### ### ### ##0.00"
                             End If
                         Next
                         dolina = nlns(arkusz1, 1)
@@ -326,7 +326,7 @@ Partial Public Class Form1
                         arkusz1.Range("H" & dolina & ":I" & dolina).Merge()
                         arkusz1.Range("D" & dolina & ":I" & dolina).Font.Size = 8
                         arkusz1.Range("C" & dolina & ":I" & dolina).HorizontalAlignment = -4152
-                        arkusz1.Range("D" & dolina & ":I" & dolina).NumberFormat = "### ### ### ##0,00"
+                        arkusz1.Range("D" & dolina & ":I" & dolina).NumberFormat = "### ### ### ##0.00"
                         arkusz1.Range("C" & dolina).Value = "Razem:"
                         ' The totals come from dtwarwal and are not summed from the VAT rows
                         ' above, so skipped rows do not change the Razem line.
@@ -342,7 +342,7 @@ Partial Public Class Form1
                         arkusz1.Range("H" & dolina & ":I" & dolina).Merge()
                         arkusz1.Range("D" & dolina).Value = "Razem brutto:"
                         arkusz1.Range("H" & dolina).Value = dtwarwal.Rows(0).Item("dok_WartBrutto")
-                        arkusz1.Range("H" & dolina).NumberFormat = "### ### ### ##0,00"
+                        arkusz1.Range("H" & dolina).NumberFormat = "### ### ### ##0.00"
                         dolina = nlns(arkusz1, 1)
                         arkusz1.Range("D" & dolina).Value = "Słownie:"
                         arkusz1.Range("D" & dolina).Font.Bold = True
