@@ -36,6 +36,7 @@ Partial Public Class Form1
                 ev.Graphics.DrawString(demostr(ii), myFont1, sb2, (750), (topmargin + ii * wysfontdemo) + (demostr.Length + 1) * wysfontdemo, New StringFormat)
             Next
         End If
+        myFont.Dispose() : sb.Dispose() : myFont1.Dispose() : sb2.Dispose()
     End Sub
     ''' <summary>
     ''' Returns the longest prefix of ln narrower than sz at Arial 8 and stops at the first
@@ -93,6 +94,7 @@ Partial Public Class Form1
         Else
             count += ile
         End If
+        myFont.Dispose() : sb.Dispose() : myFont1.Dispose() : sb2.Dispose()
         nlp = count
     End Function
     Private Sub preview_fakt()

@@ -140,7 +140,7 @@ Public Class konfiguracja
                     Return False
                 End Try
                 cmd.Dispose()
-                zawartosc = wzorce.Rows.Item(0)("wngl_Tresc").ToString.Replace(vbCr, "")
+                zawartosc = If(wzorce.Rows.Count > 0, wzorce.Rows.Item(0)("wngl_Tresc").ToString.Replace(vbCr, ""), "")
             Else
                 zawartosc = ""
             End If
@@ -569,7 +569,7 @@ Public Class konfiguracja
             End If
             Form1.Text = "Faktura wewnętrzna dla Subiekta GT - " & Form1.podmioty.Rows.Item(Form1.pdm_idx).Item(1).ToString.Trim
         End If
-        If Form1.com_dll = False Then
+        If konfiguracja_loc IsNot Nothing Then
             konfiguracja_loc.Dispose()
         End If
     End Sub
@@ -883,6 +883,8 @@ Public Class konfiguracja
                                 nowy_wiersz.ItemArray = podmioty2.Rows.Item(0).ItemArray()
                                 Form1.podmioty.Rows.Add(nowy_wiersz)
                             Catch ex As Exception
+                                podmioty2.Dispose()
+                                Continue For
                             End Try
                         End If
                         Form1.podmioty.Rows.Item(Form1.podmioty.Rows.Count - 1).Item("pd_licEmail") = podmiotrow2(0)
