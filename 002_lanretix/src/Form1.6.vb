@@ -31,6 +31,13 @@ Partial Public Class Form1
         Dim intFontTitleHeight As Short = CType(FontTitle.GetHeight(ev.Graphics), Short)
         Dim FontColor As System.Drawing.SolidBrush = New System.Drawing.SolidBrush(System.Drawing.Color.Black)
         Dim FontBack As System.Drawing.SolidBrush = New System.Drawing.SolidBrush(System.Drawing.Color.LightGray)
+        ' Frees this page's fonts and brushes; called wherever the handler returns.
+        Dim zwolnij As Action = Sub()
+                                    For Each czcionka As Font In {TheFont, TheFontB, fs8, fs9, fs9b, fs11, fs11b, FontTitle}
+                                        czcionka.Dispose()
+                                    Next
+                                    FontColor.Dispose() : FontBack.Dispose()
+                                End Sub
 
         '---------------------------------
         Dim st As String
@@ -519,7 +526,7 @@ Partial Public Class Form1
                     ' past the row just drawn, so the next page starts with the following row.
                     If count = 4 Then
                         ev.HasMorePages = True
-                        FontColor.Dispose()
+                        zwolnij()
 
                         Exit Sub
                     End If
@@ -545,7 +552,7 @@ Partial Public Class Form1
             count = CShort(nlp(ev, CShort(sdo), CShort(y), CByte(vat.Rows.Count + 2)))
             If count = 4 Then
                 ev.HasMorePages = True
-                FontColor.Dispose()
+                zwolnij()
                 Exit Sub
             End If
             ' count was saved in i before the nlp call. Restoring it and adding one leaves a blank
@@ -681,7 +688,7 @@ Partial Public Class Form1
 
             If count = 4 Then
                 ev.HasMorePages = True
-                FontColor.Dispose()
+                zwolnij()
                 Exit Sub
             End If
             count = CShort(i + 2)
@@ -762,6 +769,7 @@ Partial Public Class Form1
 #End Region
         '_________________________________________---
         lastpage(ev, CShort(sdo), CShort(y))
+        zwolnij()
         ' Everything has been printed.
         ev.HasMorePages = False
         ' Resets the state so the next print job starts again with the header.
