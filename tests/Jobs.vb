@@ -173,6 +173,13 @@ Public Class Jobs
         Dim f1 = Start()
         Menu(f1, M(f1, "mnu_konfiguracja"))
         Dim k = Czekaj(Of konfiguracja)()
+        ' Every control it shows lies inside it, and its buttons cover none of the others.
+        Dim widoczne = Ui(k, Function() k.Controls.Cast(Of Control).Where(Function(c) c.Visible).ToList())
+        Dim obszar = Ui(k, Function() k.ClientRectangle)
+        Assert.All(widoczne, Sub(c) Assert.True(obszar.Contains(c.Bounds), c.Name))
+        For Each b In {"Zapisz_konfig", "bt_anuluj"}
+            Assert.DoesNotContain(widoczne, Function(c) c.Name <> b AndAlso c.Bounds.IntersectsWith(Ctl(Of Button)(k, b).Bounds))
+        Next
         Wpisz(k, "tx_serwer", Serwer, "tx_login", SqlLogin, "tx_haslo", SqlHaslo)
         Ui(k, Sub()
                   Ctl(Of ComboBox)(k, "txlc").SelectedIndex = 1

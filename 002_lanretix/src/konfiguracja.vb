@@ -479,9 +479,11 @@ Public Class konfiguracja
                 konfiguracja_loc.txl6.Visible = True
                 konfiguracja_loc.txlw.Visible = True
 
-                konfiguracja_loc.Size = New System.Drawing.Size(589, 507)
-                konfiguracja_loc.Zapisz_konfig.Location = New System.Drawing.Point(113, 420)
-                konfiguracja_loc.bt_anuluj.Location = New System.Drawing.Point(385, 420)
+                ' The buttons go under the last caption and the form grows to hold them, from the
+                ' controls' places as the form's font scaled them.
+                konfiguracja_loc.Zapisz_konfig.Top = konfiguracja_loc.txl6.Bottom + 16
+                konfiguracja_loc.bt_anuluj.Top = konfiguracja_loc.Zapisz_konfig.Top
+                konfiguracja_loc.ClientSize = New System.Drawing.Size(konfiguracja_loc.ClientSize.Width, konfiguracja_loc.Zapisz_konfig.Bottom + 27)
 
 
                 If Form1.sprzpdm = True Then
