@@ -159,7 +159,7 @@ Public Class Rules
         ' A day without a table: the warning, no table, the rate kept.
         Ui(fv, Sub()
                    Ctl(Of DateTimePicker)(fv, "cdata").Value = New Date(rok, 1, 2)
-                   Fn(fv, "DateTimePicker2_ValueChanged", fv, EventArgs.Empty)
+                   Fn(fv, "cdata_Leave", fv, EventArgs.Empty)
                End Sub)
         Assert.True(Ui(fv, Function() Ctl(Of Label)(fv, "lt9").Visible))
         Assert.Equal("", Ui(fv, Function() Ctl(Of TextBox)(fv, "ctabela").Text))

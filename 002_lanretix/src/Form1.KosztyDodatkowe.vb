@@ -234,7 +234,7 @@ Partial Public Class Form1
         dt1.Value = dt1t
         dt2.Value = dt2t
     End Sub
-    Private Sub dane_CellContentClick(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles dane.KeyDown
+    Private Sub dane_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles dane.KeyDown
         ' Same steps as odswiez_sub; keep the two in step.
         If e.KeyValue = Keys.F5 Then
             'zapamietujemy połozenie

@@ -49,7 +49,7 @@ Partial Public Class Form1
     ''' Runs on Shown, not Load. Warehouses load first, then the login check (only without com_dll),
     ''' then the invoice list.
     ''' </summary>
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Shown
+    Private Sub Form1_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Shown
         Dim dta As New Date(Date.Now.Year.ToString, 12, 31)
         dt1.Value = "01/01/" & Date.Now.Year.ToString
         dt2.Value = dta

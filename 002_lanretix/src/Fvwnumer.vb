@@ -22,7 +22,7 @@ Public Class Fvwnumer
     ''' Runs on Leave, not on every keystroke. Val reads only a dot as the decimal mark, so "4,25"
     ''' becomes 4.25 and is shown with four decimals. Text Val cannot read becomes 0.
     ''' </summary>
-    Private Sub txtkurs_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtkurs.Leave
+    Private Sub txtkurs_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtkurs.Leave
         Dim ck As String
         Dim cc As Double = 0
         ck = txtkurs.Text.Trim
@@ -39,7 +39,7 @@ Public Class Fvwnumer
         End If
     End Sub
 
-    Private Sub DateTimePicker1_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cdata.CloseUp
+    Private Sub cdata_CloseUp(ByVal sender As Object, ByVal e As System.EventArgs) Handles cdata.CloseUp
         ' dod holds the last date loaded. Both CloseUp and Leave fire for one change, and this
         ' check makes only the first of them query.
         If kurspyt And dod <> cdata.Value.Date Then
@@ -48,7 +48,7 @@ Public Class Fvwnumer
         End If
     End Sub
 
-    Private Sub DateTimePicker2_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cdata.Leave
+    Private Sub cdata_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cdata.Leave
         If kurspyt And dod <> cdata.Value.Date Then
             dod = cdata.Value.Date
             zaladujkurs()
@@ -145,63 +145,63 @@ Public Class Fvwnumer
     ''' <summary>
     ''' Any key press or mouse click on the form or its inputs hides the warning.
     ''' </summary>
-    Private Sub Fvwnumer_Load(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
+    Private Sub Fvwnumer_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
         lt9.Visible = False
     End Sub
 
-    Private Sub txtnr_TextChanged(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtnr.KeyPress
+    Private Sub txtnr_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtnr.KeyPress
         lt9.Visible = False
     End Sub
 
-    Private Sub Combo_waluta_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Combo_waluta.KeyPress
+    Private Sub Combo_waluta_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Combo_waluta.KeyPress
         lt9.Visible = False
     End Sub
 
-    Private Sub txtkurs_TextChanged_1(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtkurs.KeyPress
+    Private Sub txtkurs_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtkurs.KeyPress
         lt9.Visible = False
     End Sub
 
-    Private Sub cdata_ValueChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles cdata.KeyPress
+    Private Sub cdata_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles cdata.KeyPress
         lt9.Visible = False
     End Sub
 
-    Private Sub cdata_ValueChanged1(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles ckur.KeyPress
+    Private Sub ckur_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles ckur.KeyPress
         lt9.Visible = False
     End Sub
 
-    Private Sub cdata_ValueChanged2(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles cbank.KeyPress
+    Private Sub cbank_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles cbank.KeyPress
         lt9.Visible = False
     End Sub
 
-    Private Sub Fvwnumer_Load2(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseClick
+    Private Sub Fvwnumer_MouseClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseClick
         lt9.Visible = False
     End Sub
 
-    Private Sub txtnr_TextChanged3(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles txtnr.MouseClick
+    Private Sub txtnr_MouseClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles txtnr.MouseClick
         lt9.Visible = False
     End Sub
 
-    Private Sub Combo_waluta_SelectedIndexChanged2(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Combo_waluta.MouseClick
+    Private Sub Combo_waluta_MouseClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Combo_waluta.MouseClick
         lt9.Visible = False
     End Sub
 
-    Private Sub txtkurs_TextChanged_2(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles txtkurs.MouseClick
+    Private Sub txtkurs_MouseClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles txtkurs.MouseClick
         lt9.Visible = False
     End Sub
 
-    Private Sub cdata_ValueChanged5(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles cdata.MouseClick
+    Private Sub cdata_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles cdata.MouseClick
         lt9.Visible = False
     End Sub
 
-    Private Sub cdata_ValueChanged4(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ckur.MouseClick
+    Private Sub ckur_MouseClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ckur.MouseClick
         lt9.Visible = False
     End Sub
 
-    Private Sub cdata_ValueChanged3(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles cbank.MouseClick
+    Private Sub cbank_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles cbank.MouseClick
         lt9.Visible = False
     End Sub
 
-    Private Sub Fvwnumer_Load4(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Fvwnumer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         cdata.Value = dod2.Date
     End Sub
 End Class

@@ -953,7 +953,7 @@ Public Class konfiguracja
         End If
     End Sub
 
-    Private Sub pdm_CellContentClick_1(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles pdm.CellDoubleClick
+    Private Sub pdm_CellDoubleClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles pdm.CellDoubleClick
         If konfig = 0 Or konfig = 1 Then
             If pdm.Rows.Count = 0 Or pdm.CurrentCellAddress.X = -1 Or pdm.CurrentCellAddress.Y = -1 Then
                 ToolTip1.Show("Nie zaznaczono" & vbCrLf & "żadnego podmiotu", Me, 50, 150, 1)
@@ -985,7 +985,7 @@ Public Class konfiguracja
         Form1.loaded = True
     End Sub
 
-    Private Sub pdm_CellContentkey(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles pdm.KeyDown
+    Private Sub pdm_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles pdm.KeyDown
         If e.KeyValue = 13 Then
             If konfig = 0 Or konfig = 1 Then
                 If pdm.Rows.Count = 0 Or pdm.CurrentCellAddress.X = -1 Or pdm.CurrentCellAddress.Y = -1 Then
@@ -1000,7 +1000,7 @@ Public Class konfiguracja
         End If
     End Sub
 
-    Private Sub CheckBox1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles winauth.CheckedChanged
+    Private Sub winauth_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles winauth.CheckedChanged
         If winauth.CheckState = CheckState.Checked Then
             tx_login.Enabled = False
             tx_haslo.Enabled = False

@@ -72,7 +72,7 @@ Public Class login
     ''' <summary>
     ''' Handles KeyDown, so Enter runs the same check as OK.
     ''' </summary>
-    Private Sub gt_pass_TextChanged(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles gt_pass.KeyDown
+    Private Sub gt_pass_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles gt_pass.KeyDown
         If e.KeyCode = Keys.Enter Then chkpsw()
     End Sub
 
