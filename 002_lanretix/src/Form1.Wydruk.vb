@@ -195,7 +195,7 @@ Partial Public Class Form1
 
         If linia = 1 Then
 
-            Dim srNaglowek As Object = New StringReader(tx_naglowek_txt)
+            Dim srNaglowek As New StringReader(tx_naglowek_txt)
             count = 0
             ' countstr holds the usable page height: sdo less two lines of the 10 pt font.
             countstr = CInt(sdo - 2 * TheFont.GetHeight(ev.Graphics))
@@ -206,7 +206,7 @@ Partial Public Class Form1
             ' it follows. The same holds for every ReadLine loop below.
             While st IsNot Nothing
                 linetop = y + count * intFontHeight
-                count += CShort(1)
+                count += 1
                 ev.Graphics.DrawString(st, TheFont, FontColor, x, linetop, New StringFormat)
                 st = srNaglowek.ReadLine()
             End While
@@ -293,18 +293,18 @@ Partial Public Class Form1
             count = 12
             While st IsNot Nothing
                 ev.Graphics.DrawString(st, TheFont, FontColor, lewy, y + count * intFontHeight, New StringFormat)
-                count += CShort(1)
+                count += 1
                 st = sr.ReadLine
             End While
             sr.Dispose()
 
             st = IIf(sprzpdm, tx_ulica.Trim.Replace(ControlChars.Cr, ""), adres.Rows(0)("adrh_adres").ToString.Trim)
             ev.Graphics.DrawString(st, TheFont, FontColor, lewy, y + count * intFontHeight, New StringFormat)
-            count += CShort(1)
+            count += 1
 
             st = IIf(sprzpdm, tx_kod.Trim + " " + tx_miasto.Trim, adres.Rows(0)("adrh_kod").ToString.Trim + " " + adres.Rows(0)("adrh_miejscowosc").ToString.Trim)
             ev.Graphics.DrawString(st, TheFont, FontColor, lewy, y + count * intFontHeight, New StringFormat)
-            count += CShort(1)
+            count += 1
 
             st = IIf(sprzpdm, "NIP: " + tx_nip.Trim, "NIP: " + adres.Rows(0)("adrh_nip").ToString.Trim)
             ev.Graphics.DrawString(st, TheFont, FontColor, lewy, y + count * intFontHeight, New StringFormat)
@@ -319,7 +319,7 @@ Partial Public Class Form1
             count = 12
             While st IsNot Nothing
                 ev.Graphics.DrawString(st, TheFont, FontColor, prawy, y + count * intFontHeight, New StringFormat)
-                count += CShort(1)
+                count += 1
                 st = sr.ReadLine
             End While
 
@@ -327,17 +327,17 @@ Partial Public Class Form1
 
             st = tx_ulica.Trim.Replace(ControlChars.Cr, "")
             ev.Graphics.DrawString(st, TheFont, FontColor, prawy, y + count * intFontHeight, New StringFormat)
-            count += CShort(1)
+            count += 1
             st = tx_kod.Trim + " " + tx_miasto.Trim
             ev.Graphics.DrawString(st, TheFont, FontColor, prawy, y + count * intFontHeight, New StringFormat)
-            count += CShort(1)
+            count += 1
             st = "NIP: " + tx_nip.Trim
             ev.Graphics.DrawString(st, TheFont, FontColor, prawy, y + count * intFontHeight, New StringFormat)
-            count += CShort(1)
+            count += 1
             If i > count Then
                 count = CShort(i)
             End If
-            count += CShort(1)
+            count += 1
 
 
             ev.Graphics.FillRectangle(Brushes.LightGray, New Rectangle(10 - c1, CInt(y + count * intFontHeight), 780 - tmp, intFontHeight))
@@ -360,7 +360,7 @@ Partial Public Class Form1
                 End If
             End While
 
-            count += CShort(1)
+            count += 1
 
             ' The header block is drawn only on the first page. Later pages start straight at the
             ' item lines.
@@ -377,8 +377,6 @@ Partial Public Class Form1
             ' lpp survives between pages, so a table broken by a page break resumes at the row
             ' that did not fit.
             While lpp < pozycje.Rows.Count
-                Dim xx As Integer
-
                 row = pozycje.Rows(lpp)
                 ' With graj set, rows with zero quantity and zero price are skipped but still
                 ' advance lpp. Lp. is lpp plus one, so skipped rows leave their numbers unused.
@@ -404,8 +402,7 @@ Partial Public Class Form1
 
                     ' ------------ Numer POZYCJI ---------------------
                     i = 1
-                    xx = lpp + 1
-                    st = xx.ToString.Trim
+                    st = (lpp + 1).ToString.Trim
 
                     ' Text in the 8 pt font sits 10% of a 10 pt line lower to centre it in the
                     ' row. Example: a line height of 16 moves it down by 1.
@@ -499,9 +496,7 @@ Partial Public Class Form1
                     ' removes them. If the minus came from the format, it would sit before that
                     ' padding and Trim could not pull it in. Example: -1234.5 prints as "-1
                     ' 234.50".
-                    Dim gz2 As Object = IIf(j >= 0, "", "-")
-                    Dim m2 As Double = Math.Abs(j)
-                    st = gz2 + m2.ToString("# ### ### ##0.00").Trim
+                    st = IIf(j >= 0, "", "-") + Math.Abs(j).ToString("# ### ### ##0.00").Trim
 
                     ev.Graphics.DrawString(st, fs8, FontColor, pozycja(i).sod + (pozycja(i).size - ev.Graphics.MeasureString(st, fs8).Width), y + count * intFontHeight + Int(intFontHeight * 0.1), New StringFormat)
 
@@ -509,9 +504,7 @@ Partial Public Class Form1
                     i = 10
                     j = row("ob_WartNetto") * row("ob_znak")
 
-                    Dim gz1 As Object = IIf(j >= 0, "", "-")
-                    Dim m1 As Double = Math.Abs(j)
-                    st = gz1 + m1.ToString("# ### ### ##0.00").Trim
+                    st = IIf(j >= 0, "", "-") + Math.Abs(j).ToString("# ### ### ##0.00").Trim
 
                     ev.Graphics.DrawString(st, fs8, FontColor, pozycja(i).sod + (pozycja(i).size - ev.Graphics.MeasureString(st, fs8).Width), y + count * intFontHeight + Int(intFontHeight * 0.1), New StringFormat)
 
@@ -549,7 +542,7 @@ Partial Public Class Form1
             ' Asks nlp for room for the whole VAT table at once: one header line, one line per VAT
             ' row and the total line. This keeps the table from being split across pages. CByte
             ' throws once vat has more than 253 rows.
-            count = CShort(nlp(ev, CShort(sdo), CShort(y), CByte(vat.Rows.Count + 2)))
+            count = nlp(ev, CShort(sdo), CShort(y), CByte(vat.Rows.Count + 2))
             If count = 4 Then
                 ev.HasMorePages = True
                 zwolnij()
@@ -571,7 +564,7 @@ Partial Public Class Form1
                 ev.Graphics.DrawLine(Pens.Black, vtr(i).sod, y + count * intFontHeight, vtr(i).sod, y + (count + 1) * intFontHeight)
 
             End While
-            count += CShort(1)
+            count += 1
 
             lpp = 0
             While lpp < vat.Rows.Count
@@ -603,9 +596,7 @@ Partial Public Class Form1
 
                     j = row("vt_wartnetto")
 
-                    Dim gz As Object = IIf(j >= 0, "", "-")
-                    Dim m As Double = Math.Abs(j)
-                    st = gz + m.ToString("# ### ### ##0.00").Trim
+                    st = IIf(j >= 0, "", "-") + Math.Abs(j).ToString("# ### ### ##0.00").Trim
 
                     ev.Graphics.DrawString(st, fs8, FontColor, vtr(i).sod + (vtr(i).size - ev.Graphics.MeasureString(st, fs8).Width), y + count * intFontHeight + Int(intFontHeight * 0.1), New StringFormat)
 
@@ -613,9 +604,7 @@ Partial Public Class Form1
                     i = 3
                     j = row("vt_wartvat")
 
-                    Dim gz3 As Object = IIf(j >= 0, "", "-")
-                    Dim m3 As Double = Math.Abs(j)
-                    st = gz3 + m3.ToString("# ### ### ##0.00").Trim
+                    st = IIf(j >= 0, "", "-") + Math.Abs(j).ToString("# ### ### ##0.00").Trim
 
                     ev.Graphics.DrawString(st, fs8, FontColor, vtr(i).sod + (vtr(i).size - ev.Graphics.MeasureString(st, fs8).Width), y + count * intFontHeight + Int(intFontHeight * 0.1), New StringFormat)
 
@@ -623,13 +612,11 @@ Partial Public Class Form1
                     i = 4
                     j = row("vt_wartbrutto")
 
-                    Dim gz4 As Object = IIf(j >= 0, "", "-")
-                    Dim m4 As Double = Math.Abs(j)
-                    st = gz4 + m4.ToString("# ### ### ##0.00").Trim
+                    st = IIf(j >= 0, "", "-") + Math.Abs(j).ToString("# ### ### ##0.00").Trim
 
                     ev.Graphics.DrawString(st, fs8, FontColor, vtr(i).sod + (vtr(i).size - ev.Graphics.MeasureString(st, fs8).Width), y + count * intFontHeight + Int(intFontHeight * 0.1), New StringFormat)
 
-                    count += CShort(1)
+                    count += 1
 
                 End If
                 lpp += 1
@@ -646,9 +633,7 @@ Partial Public Class Form1
             ' skipped by graj therefore does not change the totals.
             j = dtwarwal.Rows(0)("dok_WartNetto")
 
-            Dim gz5 As Object = IIf(j >= 0, "", "-")
-            Dim m5 As Double = Math.Abs(j)
-            st = gz5 + m5.ToString("# ### ### ##0.00").Trim
+            st = IIf(j >= 0, "", "-") + Math.Abs(j).ToString("# ### ### ##0.00").Trim
 
             ev.Graphics.DrawString(st, fs8, FontColor, vtr(i).sod + (vtr(i).size - ev.Graphics.MeasureString(st, fs8).Width), y + count * intFontHeight + Int(intFontHeight * 0.1), New StringFormat)
 
@@ -657,9 +642,7 @@ Partial Public Class Form1
             i = 3
             j = dtwarwal.Rows(0)("dok_WartVat")
 
-            Dim gz6 As Object = IIf(j >= 0, "", "-")
-            Dim m6 As Double = Math.Abs(j)
-            st = gz6 + m6.ToString("# ### ### ##0.00").Trim
+            st = IIf(j >= 0, "", "-") + Math.Abs(j).ToString("# ### ### ##0.00").Trim
 
             ev.Graphics.DrawString(st, fs8, FontColor, vtr(i).sod + (vtr(i).size - ev.Graphics.MeasureString(st, fs8).Width), y + count * intFontHeight + Int(intFontHeight * 0.1), New StringFormat)
 
@@ -667,9 +650,7 @@ Partial Public Class Form1
             i = 4
             j = dtwarwal.Rows(0)("dok_WartBrutto")
 
-            Dim gz7 As Object = IIf(j >= 0, "", "-")
-            Dim m7 As Double = Math.Abs(j)
-            st = gz7 + m7.ToString("# ### ### ##0.00").Trim
+            st = IIf(j >= 0, "", "-") + Math.Abs(j).ToString("# ### ### ##0.00").Trim
 
             ev.Graphics.DrawString(st, fs8, FontColor, vtr(i).sod + (vtr(i).size - ev.Graphics.MeasureString(st, fs8).Width), y + count * intFontHeight + Int(intFontHeight * 0.1), New StringFormat)
 
@@ -684,7 +665,7 @@ Partial Public Class Form1
             i = count
             ' The footer needs 8 free lines. If they are missing, the whole footer moves to the
             ' next page. count then restores from i plus two, leaving two blank lines.
-            count = CShort(nlp(ev, CShort(sdo), CShort(y), 8))
+            count = nlp(ev, CShort(sdo), CShort(y), 8)
 
             If count = 4 Then
                 ev.HasMorePages = True
@@ -699,13 +680,11 @@ Partial Public Class Form1
             i = 4
             j = dtwarwal.Rows(0)("dok_WartBrutto")
 
-            Dim gz8 As Object = IIf(j >= 0, "", "-")
-            Dim m8 As Double = Math.Abs(j)
-            st = gz8 + m8.ToString("# ### ### ##0.00").Trim
+            st = IIf(j >= 0, "", "-") + Math.Abs(j).ToString("# ### ### ##0.00").Trim
 
             ev.Graphics.DrawString(st, TheFontB, FontColor, vtr(i).sod + (vtr(i).size - ev.Graphics.MeasureString(st, TheFontB).Width), y + count * intFontHeight, New StringFormat)
 
-            count += CShort(1)
+            count += 1
 
             ev.Graphics.DrawString("Słownie:", fs9b, FontColor, 365 - c1, y + count * intFontHeight, New StringFormat)
 
@@ -722,7 +701,7 @@ Partial Public Class Form1
             st = sr.ReadLine
             While st IsNot Nothing
                 ev.Graphics.DrawString(st, fs9, FontColor, 449 - c1, y + count * intFontHeight, New StringFormat)
-                count += CShort(1)
+                count += 1
                 st = sr.ReadLine
             End While
 
@@ -735,31 +714,29 @@ Partial Public Class Form1
                 st = "UWAGI: Dokument wystawiono przy kursie 1 " + nrf.wt_waluta + " = " + nrf.wt_kursstr + " PLN" + _
                       (IIf(nrf.data.Trim.Length > 0, " z dnia: " + nrf.data, "")) + _
                       (IIf(nrf.bank.Trim.Length > 0, "    Bank: " + nrf.bank, ""))
-                count += CShort(1)
+                count += 1
 
                 ev.Graphics.DrawString(st, TheFont, FontColor, 44, y + count * intFontHeight, New StringFormat)
-                count += CShort(1)
+                count += 1
 
                 ' Converts the PLN net value back to the document currency. Example: 430.00 PLN at
                 ' a rate of 4.30 gives 100.00.
                 j = dtwarwal.Rows(0)("dok_Wartnetto") / nrf.wt_kurs
 
-                Dim gz9 As Object = IIf(j >= 0, "", "-")
-                Dim m9 As Double = Math.Abs(j)
-                st_slownie = gz9 + m9.ToString("### ### ### ##0.00").Trim
+                st_slownie = IIf(j >= 0, "", "-") + Math.Abs(j).ToString("### ### ### ##0.00").Trim
 
 
                 st = "              Wartość dokumentu oryginalnego w walucie: " + st_slownie + " " + nrf.wt_waluta + _
                     (IIf(nrf.tbl.Trim.Length > 0, "       Tabela: " + nrf.tbl, ""))
 
                 ev.Graphics.DrawString(st, TheFont, FontColor, 44, y + count * intFontHeight, New StringFormat)
-                count += CShort(1)
+                count += 1
             End If
 
             st = "Podpis osoby upoważnionej"
-            count += CShort(1)
+            count += 1
             ev.Graphics.DrawString(st, TheFont, FontColor, 44 + (325 - ev.Graphics.MeasureString(st, TheFont).Width) / 2, y + count * intFontHeight, New StringFormat)
-            count += CShort(1)
+            count += 1
 
             ' A bar 3 units high and 325 wide, under the caption that is centred in the same
             ' width.

@@ -60,8 +60,8 @@ Public Class login
     Public Sub tipshow(ByVal obj As Control, ByVal tekst As String)
         ' Anchors the balloon half a control height below the control, e.g. bt_ok at (183,106)
         ' sized 100x28 gives (233,148).
-        ToolTip1.Show(tekst, Me, CType((obj.Location.X + (obj.Size.Width / 2)), Integer), CType((obj.Location.Y + (1.5 * obj.Size.Height)), Integer), 1)
-        ToolTip1.Show(tekst, Me, CType((obj.Location.X + (obj.Size.Width / 2)), Integer), CType((obj.Location.Y + (1.5 * obj.Size.Height)), Integer), 5000)
+        ToolTip1.Show(tekst, Me, obj.Location.X + (obj.Size.Width / 2), obj.Location.Y + (1.5 * obj.Size.Height), 1)
+        ToolTip1.Show(tekst, Me, obj.Location.X + (obj.Size.Width / 2), obj.Location.Y + (1.5 * obj.Size.Height), 5000)
     End Sub
 
 
