@@ -14,7 +14,7 @@ Partial Public Class Form1
         ' The first column must hold the numeric document id. It is converted implicitly, and this
         ' runs before the Try.
         nr_ids = dane.CurrentRow.Cells(0).FormattedValue
-        Dim vatwal As Boolean, kzlocal As Boolean, waluta As Boolean
+        Dim vatwal As Boolean, pokaz_pkwiu As Boolean, waluta As Boolean
         ' The first load uses rate "1.0" with no currency conversion. The reload below repeats it
         ' with the rate string and currency flag taken from nrf2, so the sheet is filled from the
         ' second load.
@@ -30,13 +30,13 @@ Partial Public Class Form1
                     waluta = True
                 End If
                 If load_dane_fakt(nr_ids, nrf2.wt_kursstr, waluta) Then
-                    kzlocal = False
-                    ' kzlocal becomes True if any item has a PKWiU or SWW code. It decides whether
+                    pokaz_pkwiu = False
+                    ' pokaz_pkwiu becomes True if any item has a PKWiU or SWW code. It decides whether
                     ' D is its own column or is merged with the name in C, in the header and on
                     ' every row.
                     For Each rk_dokument In pozycje.Rows
                         If rk_dokument("tw_PKWiU").ToString.Trim.Length > 0 Or rk_dokument("tw_sww").ToString.Trim.Length > 0 Then
-                            kzlocal = True
+                            pokaz_pkwiu = True
                         End If
                     Next
                     Dim wyjatek As Boolean
@@ -184,7 +184,7 @@ Partial Public Class Form1
                         arkusz1.Range("A19").Value = "Lp"
                         arkusz1.Range("B19").Value = "Symbol"
                         arkusz1.Range("C19").Value = "Nazwa"
-                        If kzlocal = True Then
+                        If pokaz_pkwiu = True Then
                             arkusz1.Range("D19").Value = "PKWiU"
                         Else
                             arkusz1.Range("C19:D19").Merge()
@@ -195,17 +195,17 @@ Partial Public Class Form1
                         arkusz1.Range("H19").Value = "Vat%"
                         arkusz1.Range("I19").Value = "VAT"
                         arkusz1.Range("J19").Value = "Wart.netto"
-                        Dim indexataaa As Integer
+                        Dim lp As Integer
                         ' linia and strona are form-level and are reset for each export. linia is
                         ' also advanced directly at several points below.
                         linia = 19
                         strona = 1
-                        indexataaa = 0
+                        lp = 0
                         For Each rk_dokument In pozycje.Rows
                             'pozycja inf, inf sl, naglowek, opis
                             If Not ((vatwal = True And rk_dokument("ob_ilosc") = 0 And rk_dokument("ob_cenanetto") = 0)) Then
                                 dolina = nlns(arkusz1, 1)
-                                indexataaa = indexataaa + 1
+                                lp = lp + 1
                                 arkusz1.Range("J" & dolina & ":K" & dolina).Merge()
                                 arkusz1.Range("A" & dolina & ":K" & dolina).Borders(9).Weight = 2
                                 arkusz1.Range("A" & dolina & ":K" & dolina).Font.Size = 8
@@ -217,7 +217,7 @@ Partial Public Class Form1
                                 arkusz1.Range("A" & dolina).Borders(7).LineStyle = 1
                                 arkusz1.Range("K" & dolina).Borders(10).LineStyle = 1
                                 arkusz1.Range("A" & dolina & ":K" & dolina).Borders(11).LineStyle = 1
-                                arkusz1.Range("A" & dolina).Value = indexataaa.ToString.Trim
+                                arkusz1.Range("A" & dolina).Value = lp.ToString.Trim
                                 arkusz1.Range("B" & dolina).Value = rk_dokument("tw_symbol").ToString.Trim
                                 If demo = False Then
                                     arkusz1.Range("C" & dolina).Value = rk_dokument("tw_nazwa").ToString.Trim
@@ -226,7 +226,7 @@ Partial Public Class Form1
                                     ' shown. Shorter names are kept whole.
                                     arkusz1.Range("C" & dolina).Value = "WERSJA DEMO *" & rk_dokument("tw_nazwa").ToString.Trim.Substring(0, IIf(rk_dokument("tw_nazwa").ToString.Trim.Length > 15, 15, rk_dokument("tw_nazwa").ToString.Trim.Length)) & "* DEMO"
                                 End If
-                                If kzlocal = True Then
+                                If pokaz_pkwiu = True Then
                                     If rk_dokument("tw_PKWiU").ToString.Trim.Length = 0 Then
                                         arkusz1.Range("D" & dolina).Value = rk_dokument("tw_sww").ToString.Trim
                                     Else
@@ -378,15 +378,15 @@ Partial Public Class Form1
                             arkusz1.Range("B" & dolina & ":J" & dolina).NumberFormat = "@"
                             arkusz1.Range("B" & dolina).HorizontalAlignment = -4131
                             arkusz1.Range("B" & dolina).Font.Size = 10
-                            Dim dttt As Double
+                            Dim wartosc_waluta As Double
                             ' The original-currency value is the net total divided by the rate.
                             ' Example: 4300.00 / 4.30 = 1000.00.
-                            dttt = dtwarwal.Rows(0).Item("dok_Wartnetto") / nrf2.wt_kurs
+                            wartosc_waluta = dtwarwal.Rows(0).Item("dok_Wartnetto") / nrf2.wt_kurs
                             ' The sign is removed before formatting and put back after Trim, so
                             ' the leading blanks left by the format's literal spaces never sit
                             ' between the minus and the digits. "." in a .NET format string prints
                             ' the current culture's decimal separator.
-                            txt_slownie = IIf(dttt >= 0, "", "-") + Math.Abs(dttt).ToString("### ### ### ##0.00").Trim
+                            txt_slownie = IIf(wartosc_waluta >= 0, "", "-") + Math.Abs(wartosc_waluta).ToString("### ### ### ##0.00").Trim
                             arkusz1.Range("B" & dolina).Value = "             Wartość dokumentu oryginalnego w walucie: " & txt_slownie & " " & nrf2.wt_waluta + IIf(nrf2.tbl.Trim.Length > 0, "         Tabela: " & nrf2.tbl, "")
                         End If
                         linia = linia + 1

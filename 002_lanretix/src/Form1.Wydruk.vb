@@ -45,10 +45,10 @@ Partial Public Class Form1
         Dim sr As StringReader
         Dim row As DataRow
         Dim st_slownie As String
-        Dim PokazRozbVat As Boolean
+        Dim pokaz_pkwiu As Boolean
         Dim pozycja(11) As faktura
         Dim vtr(4) As faktura
-        Dim sod, sdo As Integer
+        Dim szerokosc, wysokosc As Integer
         Dim lewy, prawy As Integer
         Dim c1 As Integer
         Dim x, y As Single
@@ -57,13 +57,13 @@ Partial Public Class Form1
 
         ' Mono leaves PrintableArea empty; the page's bounds stand in for it there.
         Dim obszar As RectangleF = If(ev.PageSettings.PrintableArea.IsEmpty, ev.PageBounds, ev.PageSettings.PrintableArea)
-        sod = CInt(obszar.Width - 40)
-        sdo = CInt(obszar.Height - 40)
+        szerokosc = CInt(obszar.Width - 40)
+        wysokosc = CInt(obszar.Height - 40)
 
         ' On a printable width of 750 units or less, every column moves 10 units left. The last
         ' item column also narrows by 4 (tmp), so the table fits.
-        If sod > 750 Then c1 = 0 Else c1 = 10
-        If sod > 750 Then tmp = 0 Else tmp = 4
+        If szerokosc > 750 Then c1 = 0 Else c1 = 10
+        If szerokosc > 750 Then tmp = 0 Else tmp = 4
         ' vtr describes the VAT table and pozycja the item table. Index 0 of each is not used. sod
         ' is a column's left edge and sdo its right edge. Each column starts one unit after the
         ' previous one ends.
@@ -108,7 +108,7 @@ Partial Public Class Form1
             pozycja(3).sod = CShort(181 - c1)
             pozycja(3).sdo = CShort(359 - c1)
 
-            ' pozycja(11) is the name column merged with the PKWiU column, used when PokazRozbVat
+            ' pozycja(11) is the name column merged with the PKWiU column, used when pokaz_pkwiu
             ' is False. Its width always reaches 448, the PKWiU right edge: 267 from 181, or 307
             ' from 141.
             pozycja(11).ngl = "Nazwa"
@@ -167,7 +167,7 @@ Partial Public Class Form1
         pozycja(10).sod = CShort(718 - c1)
         pozycja(10).sdo = CShort(793 - c1 - tmp)
 
-        PokazRozbVat = False
+        pokaz_pkwiu = False
 
         idDokumentu = CInt(dane.CurrentRow.Cells(0).FormattedValue)
 
@@ -175,7 +175,7 @@ Partial Public Class Form1
         ' column.
         For Each row In pozycje.Rows
             If row("tw_PKWiU").ToString.Trim.Length > 0 Or row("tw_sww").ToString.Trim.Length > 0 Then
-                PokazRozbVat = True
+                pokaz_pkwiu = True
             End If
         Next
 
@@ -197,8 +197,8 @@ Partial Public Class Form1
 
             Dim srNaglowek As New StringReader(tx_naglowek_txt)
             count = 0
-            ' countstr holds the usable page height: sdo less two lines of the 10 pt font.
-            countstr = CInt(sdo - 2 * TheFont.GetHeight(ev.Graphics))
+            ' countstr holds the usable page height: wysokosc less two lines of the 10 pt font.
+            countstr = CInt(wysokosc - 2 * TheFont.GetHeight(ev.Graphics))
             st = srNaglowek.ReadLine()
 
             ' ReadLine gives Nothing at the end of the text. VB's = and <> treat Nothing and "" as
@@ -212,7 +212,7 @@ Partial Public Class Form1
             End While
 
             'Miejsce wystawienia
-            lewy = sod - 220
+            lewy = szerokosc - 220
 
             count = 0
             ev.Graphics.FillRectangle(Brushes.LightGray, New Rectangle(lewy, CInt(y + count * intFontHeight), 220, intFontHeight))
@@ -252,29 +252,29 @@ Partial Public Class Form1
 
             count = 8
             st = dokument.Rows(0)("dok_tytul") + " wewnętrzna z tytułu nabycia wewnątrzwspólnotowego: " + nrf.nrf
-            ev.Graphics.DrawString(st, TheFontB, FontColor, 20 + (sod - ev.Graphics.MeasureString(st, TheFontB).Width) / 2, y + count * intFontHeight, New StringFormat)
+            ev.Graphics.DrawString(st, TheFontB, FontColor, 20 + (szerokosc - ev.Graphics.MeasureString(st, TheFontB).Width) / 2, y + count * intFontHeight, New StringFormat)
 
             count = 9
             If dokument.Rows(0)("dok_podtytul").ToString.Trim.Length = 0 Then
                 st = "Dokument dostawcy: " + dokument.Rows(0)("dok_NrPelnyOryg")
-                ev.Graphics.DrawString(st, TheFont, FontColor, 20 + (sod - ev.Graphics.MeasureString(st, TheFont).Width) / 2, y + count * intFontHeight, New StringFormat)
+                ev.Graphics.DrawString(st, TheFont, FontColor, 20 + (szerokosc - ev.Graphics.MeasureString(st, TheFont).Width) / 2, y + count * intFontHeight, New StringFormat)
             Else
 
                 ' Podtytul strony 1
                 st = dokument.Rows(0)("dok_podtytul").ToString.Trim
 
-                ev.Graphics.DrawString(st, TheFont, FontColor, 20 + (sod - ev.Graphics.MeasureString(st, TheFont).Width) / 2, y + count * intFontHeight, New StringFormat)
+                ev.Graphics.DrawString(st, TheFont, FontColor, 20 + (szerokosc - ev.Graphics.MeasureString(st, TheFont).Width) / 2, y + count * intFontHeight, New StringFormat)
 
                 count = 10
                 st = "Dokument dostawcy: " + dokument.Rows(0)("dok_NrPelnyOryg")
-                ev.Graphics.DrawString(st, TheFont, FontColor, 20 + (sod - ev.Graphics.MeasureString(st, TheFont).Width) / 2, y + count * intFontHeight, New StringFormat)
+                ev.Graphics.DrawString(st, TheFont, FontColor, 20 + (szerokosc - ev.Graphics.MeasureString(st, TheFont).Width) / 2, y + count * intFontHeight, New StringFormat)
             End If
 
             count = 11
             lewy = 40
             ev.Graphics.FillRectangle(Brushes.LightGray, New Rectangle(lewy, CInt(y + count * intFontHeight), 300, intFontHeight))
-            ' Two 300-wide boxes: the seller starts at x 40, and the buyer ends 20 short of sod.
-            prawy = sod - 320
+            ' Two 300-wide boxes: the seller starts at x 40, and the buyer ends 20 short of szerokosc.
+            prawy = szerokosc - 320
 
             ev.Graphics.FillRectangle(Brushes.LightGray, New Rectangle(prawy, CInt(y + count * intFontHeight), 300, intFontHeight))
             st = "Sprzedawca:"
@@ -350,7 +350,7 @@ Partial Public Class Form1
             While i <= 9
                 i += 1
 
-                If PokazRozbVat = False And i = 3 Then
+                If pokaz_pkwiu = False And i = 3 Then
                     ev.Graphics.DrawString(pozycja(11).ngl, fs9, FontColor, pozycja(11).sod + (pozycja(11).size - ev.Graphics.MeasureString(pozycja(11).ngl, fs9).Width) / 2, y + count * intFontHeight, New StringFormat)
                     ev.Graphics.DrawLine(Pens.Black, pozycja(11).sod, y + count * intFontHeight, pozycja(11).sod, y + (count + 1) * intFontHeight)
                     i += 1
@@ -390,7 +390,7 @@ Partial Public Class Form1
                     While i <= 9
                         i += 1
 
-                        If PokazRozbVat = False And i = 3 Then
+                        If pokaz_pkwiu = False And i = 3 Then
                             ev.Graphics.DrawLine(Pens.Black, pozycja(11).sod, y + count * intFontHeight, pozycja(11).sod, y + (count + 1) * intFontHeight)
                             i = i + 1
                         Else
@@ -424,7 +424,7 @@ Partial Public Class Form1
 
                     End If
 
-                    If PokazRozbVat Then
+                    If pokaz_pkwiu Then
                         i = 3
                         st = zmlinie(st, ev, pozycja(i).size)
                         ev.Graphics.DrawString(st, fs8, FontColor, pozycja(i).sod, y + count * intFontHeight + Int(intFontHeight * 0.1), New StringFormat)
@@ -510,7 +510,7 @@ Partial Public Class Form1
 
                     '------------------------------------------
 
-                    count = nlp(ev, CShort(sdo), CShort(y), 1)
+                    count = nlp(ev, CShort(wysokosc), CShort(y), 1)
 #End Region
 
                     lpp += 1
@@ -542,7 +542,7 @@ Partial Public Class Form1
             ' Asks nlp for room for the whole VAT table at once: one header line, one line per VAT
             ' row and the total line. This keeps the table from being split across pages. CByte
             ' throws once vat has more than 253 rows.
-            count = nlp(ev, CShort(sdo), CShort(y), CByte(vat.Rows.Count + 2))
+            count = nlp(ev, CShort(wysokosc), CShort(y), CByte(vat.Rows.Count + 2))
             If count = 4 Then
                 ev.HasMorePages = True
                 zwolnij()
@@ -665,7 +665,7 @@ Partial Public Class Form1
             i = count
             ' The footer needs 8 free lines. If they are missing, the whole footer moves to the
             ' next page. count then restores from i plus two, leaving two blank lines.
-            count = nlp(ev, CShort(sdo), CShort(y), 8)
+            count = nlp(ev, CShort(wysokosc), CShort(y), 8)
 
             If count = 4 Then
                 ev.HasMorePages = True
@@ -745,7 +745,7 @@ Partial Public Class Form1
         End If
 #End Region
         '_________________________________________---
-        lastpage(ev, CShort(sdo), CShort(y))
+        lastpage(ev, CShort(wysokosc), CShort(y))
         zwolnij()
         ' Everything has been printed.
         ev.HasMorePages = False
