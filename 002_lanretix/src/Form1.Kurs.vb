@@ -30,11 +30,11 @@ Partial Public Class Form1
 
 
     Private Function fn_nrfw() As Kurs
-        Dim z, opis As String
+        Dim opis As String
         Dim dane_dok As New Kurs
         Dim nrdp As KursOpis
         Dim dod As Date
-        Dim adr As Integer
+        Dim id_dok As Integer
         Dim ws As Integer = 0
         Dim id_banku As Integer = -1
 
@@ -58,7 +58,6 @@ Partial Public Class Form1
         dane_dok.wt_kurs_org = dokument.Rows(0)("dok_walutakurs")
 
         dane_dok.wt_waluta_org = dokument.Rows(0)("dok_waluta")
-        z = dane_dok.wt_kurs_org.ToString("#####0.0000")
 
         opis = dokument.Rows(0)("dok_Uwagi").ToString.Trim
         Dim org_opis As String = opis
@@ -92,9 +91,9 @@ Partial Public Class Form1
             nrfwn.Combo_waluta.Enabled = False
         End If
         nrfwn.Combo_waluta.Text = dane_dok.wt_waluta_org
-        nrfwn.txtkurs.Text = z
+        nrfwn.txtkurs.Text = dane_dok.wt_kurs_org.ToString("#####0.0000")
         dod = dokument.Rows(0)("dok_datawyst")
-        adr = dokument.Rows(0)("dok_id")
+        id_dok = dokument.Rows(0)("dok_id")
 
 
         ' Values already stored in the notes override the defaults taken from the document.
@@ -180,7 +179,6 @@ Partial Public Class Form1
             Try
 
                 Dim myCommand As New SqlCommand
-                Dim st As String
                 Dim uwagi As String
                 ' These keys and the " | " separators must match what podziel_opis reads back. The
                 ' previous notes are appended only when a table name is set, and only when they
@@ -191,15 +189,14 @@ Partial Public Class Form1
                         IIf(fn_nrfw.bank.Length > 0, "Bank: " + fn_nrfw.bank + " | ", "") + _
                         IIf(fn_nrfw.tbl.Length > 0, "Tabela: " + fn_nrfw.tbl + " | " + IIf(org_opis.StartsWith("Faktura wewnętrzna: "), "", org_opis.Replace("'", "")), "") + _
                         IIf(nrdp.opis.Length > 0, nrdp.opis.Replace("'", """"), "")
-                st = "UPDATE dok__dokument SET dok_Uwagi=@uwagi where dok_id=@id"
 
 
                 myCommand.Connection = myConnection
-                myCommand.CommandText = st
+                myCommand.CommandText = "UPDATE dok__dokument SET dok_Uwagi=@uwagi where dok_id=@id"
                 myCommand.CommandTimeout = 15
                 myCommand.CommandType = CommandType.Text
                 myCommand.Parameters.AddWithValue("@uwagi", uwagi)
-                myCommand.Parameters.AddWithValue("@id", adr)
+                myCommand.Parameters.AddWithValue("@id", id_dok)
 
 
                 myCommand.ExecuteNonQuery()
@@ -213,12 +210,12 @@ Partial Public Class Form1
     End Function
 
     Private Function podziel_opis(ByVal opis As String, ByVal dt As Date) As KursOpis ' rozpisuje tekst uwag na numer, kurs, tabela itp. Dodatkowy opis po | jest dyskretny.
-        Dim tekst As String
+        Dim klucz As String
         Dim pozycje() As String
-        Dim temp() As String
+        Dim para() As String
         Dim wsk As Byte
         Dim jest As Boolean = False
-        Dim dyskretny As String ' jezeli nie zaczyna się od "Faktura wewnętrzna" to nie ma sensu przeszukiwać, czyli brak danych do odczytu
+        Dim wartosc As String ' jezeli nie zaczyna się od "Faktura wewnętrzna" to nie ma sensu przeszukiwać, czyli brak danych do odczytu
         podziel_opis.kurs = ""
         wsk = 0
         podziel_opis.bank = ""
@@ -226,8 +223,8 @@ Partial Public Class Form1
         podziel_opis.numer = ""
         podziel_opis.opis = ""
         podziel_opis.tbl = ""
-        tekst = ""
-        dyskretny = ""
+        klucz = ""
+        wartosc = ""
         ' Parsing runs only when the trimmed notes start with "Faktura wewnętrzna: " and hold more
         ' than that prefix; otherwise every field keeps its empty default and dt stays the passed
         ' date.
@@ -237,21 +234,21 @@ Partial Public Class Form1
             While wsk < pozycje.Length
                 ' Only the text between the first and second colon is taken as the value, so a
                 ' value that itself holds a colon is cut short.
-                temp = pozycje(wsk).Trim.Split(":")
+                para = pozycje(wsk).Trim.Split(":")
                 jest = True
-                If temp.Length > 1 Then
-                    tekst = temp(0).Trim.ToUpper
-                    dyskretny = temp(1).Trim
-                    Select Case tekst
+                If para.Length > 1 Then
+                    klucz = para(0).Trim.ToUpper
+                    wartosc = para(1).Trim
+                    Select Case klucz
                         Case "FAKTURA WEWNĘTRZNA"
-                            podziel_opis.numer = dyskretny
+                            podziel_opis.numer = wartosc
                             jest = False
                         Case "KURS"
                             jest = False
                             Try
                                 ' Val yields 0 for text that is not a number, so a zero, negative
                                 ' or unreadable rate leaves kurs empty.
-                                If Val(dyskretny.Replace(",", ".")) > 0 Then podziel_opis.kurs = dyskretny.Replace(",", ".")
+                                If Val(wartosc.Replace(",", ".")) > 0 Then podziel_opis.kurs = wartosc.Replace(",", ".")
                             Catch ex As Exception
 
                             End Try
@@ -259,17 +256,17 @@ Partial Public Class Form1
                         Case "DATA"
                             jest = False
                             Try
-                                podziel_opis.dt = DateTime.Parse(dyskretny)
+                                podziel_opis.dt = DateTime.Parse(wartosc)
                             Catch ex As Exception
 
                             End Try
 
                         Case "BANK"
                             jest = False
-                            podziel_opis.bank = dyskretny
+                            podziel_opis.bank = wartosc
                         Case "TABELA"
                             jest = False
-                            podziel_opis.tbl = dyskretny
+                            podziel_opis.tbl = wartosc
                     End Select
 
                 End If

@@ -119,11 +119,9 @@ Public Class Fvwnumer
             ctabela.Text = ""
             Exit Sub
         End If
-        ' bankid is reused here as the rate-type index. Cases 0, 1 and 2 follow the ckur item
-        ' order: sprzedaży, średni, zakupu. With no rate type selected, kursc stays 0 and the
-        ' warning is shown.
-        bankid = ckur.SelectedIndex
-        Select Case bankid
+        ' Cases 0, 1 and 2 follow the ckur item order: sprzedaży, średni, zakupu. With no rate
+        ' type selected, kursc stays 0 and the warning is shown.
+        Select Case ckur.SelectedIndex
             Case 0
                 kursc = ds1.Rows(0).Item("wk_Sprzedaz")
             Case 1
