@@ -3,7 +3,7 @@ Imports System.Data.SqlClient
 Partial Public Class Form1
     Inherits Form
 
-    Private d As Integer
+    Private pozycja_slowa As Integer
 
 #Region "Pomocnicza"
     ''' <summary>
@@ -16,7 +16,7 @@ Partial Public Class Form1
         Dim dtVatTowar As New DataTable
         Dim jestex As Boolean
         Dim jestvatex As Boolean = False
-        Dim perc, wkurs, jkurs, wpln, vk, vp As Double
+        Dim wkurs, jkurs, suma_netto, suma_vat, suma_brutto As Double
         Dim wiersz As DataRow
         Dim kurs2 As String
         Dim sqltxt As String = ""
@@ -260,18 +260,18 @@ Partial Public Class Form1
         ' VAT summary rows, in both dokument and dtwarwal. This keeps the header totals equal to
         ' the per-rate table cent for cent.
         If sprzcen Then
-            vk = 0 : vp = 0 : wpln = 0
+            suma_netto = 0 : suma_vat = 0 : suma_brutto = 0
             For Each wiersz In vat.Rows
-                vk = vk + wiersz.Item("vt_wartnetto")
-                vp = vp + wiersz.Item("vt_wartvat")
-                wpln = wpln + wiersz.Item("vt_wartbrutto")
+                suma_netto = suma_netto + wiersz.Item("vt_wartnetto")
+                suma_vat = suma_vat + wiersz.Item("vt_wartvat")
+                suma_brutto = suma_brutto + wiersz.Item("vt_wartbrutto")
             Next
-            dokument.Rows(0).Item("dok_WartNetto") = vk
-            dokument.Rows(0).Item("dok_WartVat") = vp
-            dokument.Rows(0).Item("dok_WartBrutto") = wpln
-            dtwarwal.Rows(0).Item("dok_WartNetto") = vk
-            dtwarwal.Rows(0).Item("dok_WartVat") = vp
-            dtwarwal.Rows(0).Item("dok_WartBrutto") = wpln
+            dokument.Rows(0).Item("dok_WartNetto") = suma_netto
+            dokument.Rows(0).Item("dok_WartVat") = suma_vat
+            dokument.Rows(0).Item("dok_WartBrutto") = suma_brutto
+            dtwarwal.Rows(0).Item("dok_WartNetto") = suma_netto
+            dtwarwal.Rows(0).Item("dok_WartVat") = suma_vat
+            dtwarwal.Rows(0).Item("dok_WartBrutto") = suma_brutto
 
         End If
         ' This check runs after dokument and dtwarwal have been overwritten. A False result here

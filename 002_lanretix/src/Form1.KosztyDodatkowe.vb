@@ -117,57 +117,57 @@ Partial Public Class Form1
             End If
             If load_dane_fakt(dok_id, nrf.wt_kursstr, jestprzelicz) Then  'pobiera towary z przeliczonego dokumentu
                 Try
-                    Dim dr As New PrintPreviewDialog
-                    dr.Name = "printPreviewDialog1"
-                    dr.FormBorderStyle = Windows.Forms.FormBorderStyle.Fixed3D
-                    dr.Document = ThePrintDocument
-                    dr.Enabled = True
-                    dr.MaximizeBox = True
-                    dr.Opacity = 1
-                    dr.TransparencyKey = Color.Empty
-                    dr.Visible = False
-                    dr.Width = 900
-                    dr.Height = 700
+                    Dim podglad As New PrintPreviewDialog
+                    podglad.Name = "printPreviewDialog1"
+                    podglad.FormBorderStyle = Windows.Forms.FormBorderStyle.Fixed3D
+                    podglad.Document = ThePrintDocument
+                    podglad.Enabled = True
+                    podglad.MaximizeBox = True
+                    podglad.Opacity = 1
+                    podglad.TransparencyKey = Color.Empty
+                    podglad.Visible = False
+                    podglad.Width = 900
+                    podglad.Height = 700
                     Dim pc = ThePrintDocument.PrintController
-                    dr.ShowDialog()
+                    podglad.ShowDialog()
                     ThePrintDocument.PrintController = pc
                 Catch ex2 As Exception
-                    MsgBox("Nie udało się zainicjować wydruku. Opis błędu: " + ex2.Message.ToString)
+                    MsgBox("Nie udało się zainicjować wydruku. Opis błędu: " + ex2.Message)
                 End Try
             End If
         End If
     End Sub
     ''' <summary>
-    ''' Keeps its position in d between calls, and f holds the position from before the last call.
-    ''' reset starts again at 0, and ret rewinds to f so the last word is read again. A word is any
-    ''' run of non-alphanumeric characters, spaces included, plus the following non-space run, so
-    ''' joining the words rebuilds the text.
+    ''' Keeps its position in pozycja_slowa between calls, and pozycja_poprzednia holds the position
+    ''' from before the last call. reset starts again at 0, and ret rewinds to pozycja_poprzednia so
+    ''' the last word is read again. A word is any run of non-alphanumeric characters, spaces
+    ''' included, plus the following non-space run, so joining the words rebuilds the text.
     ''' </summary>
     Function GetNextWord(ByVal txt As String, Optional ByVal reset As Boolean = False, Optional ByVal ret As Boolean = False) As String
         Dim word As String = ""
         If ret Then
-            d = f
+            pozycja_slowa = pozycja_poprzednia
             Return ""
         Else
-            f = d
+            pozycja_poprzednia = pozycja_slowa
             If reset Then
-                d = 0
+                pozycja_slowa = 0
                 Return ""
             End If
-            If d >= txt.Length Then
+            If pozycja_slowa >= txt.Length Then
                 Return ""
             End If
-            While Not Char.IsLetterOrDigit(txt(d))
-                word += txt(d)
-                d += 1
-                If d >= txt.Length Then
+            While Not Char.IsLetterOrDigit(txt(pozycja_slowa))
+                word += txt(pozycja_slowa)
+                pozycja_slowa += 1
+                If pozycja_slowa >= txt.Length Then
                     Return word
                 End If
             End While
-            While Not Char.IsWhiteSpace(txt(d))
-                word += txt(d)
-                d += 1
-                If d >= txt.Length Then
+            While Not Char.IsWhiteSpace(txt(pozycja_slowa))
+                word += txt(pozycja_slowa)
+                pozycja_slowa += 1
+                If pozycja_slowa >= txt.Length Then
                     Return word
                 End If
             End While
@@ -258,29 +258,28 @@ Partial Public Class Form1
         Dim ii As Integer = 0
         Dim i As Integer = 0
         Dim myDataRow As DataRow
-        Dim ll As New login
-        Dim faza As String = ""
+        Dim okno As New login
+        Dim nazwa As String = ""
         login.gt_login.Items.Clear()
         loginok = False
         For Each myDataRow In pracownicy.Rows
-            faza = myDataRow("uz_Nazwisko") + " " + myDataRow("uz_Imie")
-            ll.gt_login.Items.Add(faza)
+            nazwa = myDataRow("uz_Nazwisko") + " " + myDataRow("uz_Imie")
+            okno.gt_login.Items.Add(nazwa)
             If myDataRow("uz_id") = 1 Then i = ii
             ii += 1
         Next myDataRow
-        ll.gt_login.SelectedIndex = i
-        ll.iln = 0
-        ll.ShowDialog(Me)
-        ll.Dispose()
+        okno.gt_login.SelectedIndex = i
+        okno.liczba_prob = 0
+        okno.ShowDialog(Me)
+        okno.Dispose()
         If loginok = False Then End
         Me.Show()
-        Exit Sub
     End Sub
     Private Sub InstrukcjaObsługiToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles InstrukcjaObsługiToolStripMenuItem.Click
         Dim path As String
         ' Quote characters are stripped from the executable path before its folder is taken. If no
         ' folder results, the current directory is used.
-        path = System.IO.Path.GetDirectoryName(System.Environment.GetCommandLineArgs()(0).Replace(Chr(34), "").Replace(Chr(34), "").Replace(Chr(34), "").Trim())
+        path = System.IO.Path.GetDirectoryName(System.Environment.GetCommandLineArgs()(0).Replace(Chr(34), "").Trim())
         If String.IsNullOrEmpty(path) Then
             path = System.Environment.CurrentDirectory
         End If
@@ -395,7 +394,7 @@ Partial Public Class Form1
         Dim subiektGT As Subiekt = Nothing
         Dim dokument As SuDokument = Nothing
         Dim poz As SuPozycja
-        Dim suw1 As Double = 0
+        Dim suma_ilosci As Double = 0
         ' Starts far above any real quantity so the first line always becomes the candidate for
         ' the rounding leftover.
         Dim suw_min As Double = 100000000000000000
@@ -440,7 +439,7 @@ Partial Public Class Form1
             ' these totals. The chosen total must be non-zero for the selected mode.
             For Each poz In dokument.Pozycje
                 wartnettprzel += poz.WartoscNettoPoRabacie
-                suw1 += poz.IloscJm
+                suma_ilosci += poz.IloscJm
                 If poz.IloscJm < suw_min Then
                     suw_min = poz.IloscJm
                     kwotaoryg_wal = poz.WartoscNettoPoRabacie
@@ -472,7 +471,7 @@ Partial Public Class Form1
                 If wartosc Then
                     kwotadopl = Math.Round(((poz.WartoscNettoPoRabacie / wartnettprzel) * kwdok), 2)
                 Else
-                    kwotadopl = Math.Round(((poz.IloscJm / suw1) * kwdok), 2)
+                    kwotadopl = Math.Round(((poz.IloscJm / suma_ilosci) * kwdok), 2)
                 End If
                 poz.WartoscNettoPoRabacie += kwotadopl
                 dopłposzcena = poz.CenaNettoPoRabacie - cenanetto
@@ -518,7 +517,7 @@ Partial Public Class Form1
             obcyzapis = "Wartość oryginalna dokumentu: " + wartnettprzel.ToString("### ### ### ### ##0.00").Trim + " " + dok_wal + ",  wartość doliczonych kosztów dodatkowych: " + dopłposzcena.ToString("### ### ### ### ##0.00").Trim + " " + dok_wal
             If Not String.IsNullOrEmpty(dokument.Uwagi.ToString.Trim) Then
                 ' Appends to any existing remarks and keeps the result within 499 characters.
-                dokument.Uwagi = Strings.Left(CType(dokument.Uwagi + "  (" + obcyzapis + ")", String), 499)
+                dokument.Uwagi = Strings.Left(dokument.Uwagi + "  (" + obcyzapis + ")", 499)
             Else : dokument.Uwagi = Strings.Left(obcyzapis, 499)
             End If
             dokument.Zapisz()

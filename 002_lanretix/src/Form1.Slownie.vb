@@ -50,9 +50,8 @@ Partial Public Class Form1
     ''' then the invoice list.
     ''' </summary>
     Private Sub Form1_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Shown
-        Dim dta As New Date(Date.Now.Year.ToString, 12, 31)
         dt1.Value = "01/01/" & Date.Now.Year.ToString
-        dt2.Value = dta
+        dt2.Value = New Date(Date.Now.Year, 12, 31)
         srv_db = ""
 
         ReadLicense("", False)
@@ -349,11 +348,11 @@ Partial Public Class Form1
     End Function
 
     ''' <summary>
-    ''' Throws if bb is longer than aa, which is why callers pad with zeros first.
+    ''' Throws if ile is more than the length of tekst, which is why callers pad with zeros first.
     ''' </summary>
-    Function strright(ByVal aa As String, ByVal bb As Short) As String
+    Function strright(ByVal tekst As String, ByVal ile As Short) As String
         'Funkcja tekstowa, pobierająca od końca n znaków
-        strright = aa.Substring(aa.Length - bb)
+        strright = tekst.Substring(tekst.Length - ile)
     End Function
 
     Private Sub druk_fakt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles druk_fakt.Click
@@ -361,9 +360,9 @@ Partial Public Class Form1
     End Sub
 
     Private Sub mnuAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_oprg.Click
-        Dim myRely As New fm_about
-        myRely.init(False)
-        myRely.Dispose()
+        Dim okno As New fm_about
+        okno.init(False)
+        okno.Dispose()
     End Sub
 
     Private Sub mnuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_exit.Click
@@ -426,7 +425,7 @@ Partial Public Class Form1
                             ThePrintDocument.Print()
                         End If
                     Catch ex As Exception
-                        MsgBox("Nie udało się zainicjować wydruku. Opis błędu: " + ex.Message.ToString)
+                        MsgBox("Nie udało się zainicjować wydruku. Opis błędu: " + ex.Message)
 
                     End Try
                 End If

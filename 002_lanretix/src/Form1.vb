@@ -104,7 +104,6 @@ Partial Public Class Form1
         If pdm.Trim.Length = 0 Then
             Return False
         End If
-        pdm.Trim()
         If Not Wspolne_RALSAZA.sql_Select(myConnection, True, magazyny, "SELECT mag_id, mag_nazwa, mag_symbol, mag_Glowny FROM dbo.sl_magazyn", "Bład odczytu danych magazynów", Nothing, 1500, Nothing) Then
             Return False
         End If
