@@ -1,31 +1,31 @@
 Public Class login
-    Public iln As Byte = 0
+    Public liczba_prob As Byte = 0
 
     Private Sub bt_ok_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bt_ok.Click
         chkpsw()
     End Sub
     Private Sub chkpsw()
-        Dim ps As String = ""
+        Dim haslo_zapisane As String = ""
         If gt_login.SelectedIndex = -1 Then
             tipshow(gt_login, "Nie wybrano użytkownika....")
             Exit Sub
         End If
         ' The combo box index is used as the row index, so the list must hold the employees in the
         ' same order as Form1.pracownicy.
-        ps = Form1.pracownicy.Rows(gt_login.SelectedIndex).Item("uz_Haslo").ToString
+        haslo_zapisane = Form1.pracownicy.Rows(gt_login.SelectedIndex).Item("uz_Haslo").ToString
         ' Counts only attempts with a user selected; the fourth failure ends the program.
-        iln += 1
+        liczba_prob += 1
         Try
-            Dim AplikacjaGT As New InsERT.Dodatki
+            Dim dodatki As New InsERT.Dodatki
             ' With no stored password, only an empty entry (after trimming) is accepted.
-            If String.IsNullOrEmpty(ps) Then
+            If String.IsNullOrEmpty(haslo_zapisane) Then
                 If String.IsNullOrEmpty(gt_pass.Text.Trim) Then
-                    Form1.gt_pass = AplikacjaGT.Szyfruj(gt_pass.Text.Trim)
+                    Form1.gt_pass = dodatki.Szyfruj(gt_pass.Text.Trim)
                     Form1.gt_login = gt_login.Text.Trim
                     Form1.loginok = True
                     Me.Close()
                 Else
-                    If iln > 3 Then
+                    If liczba_prob > 3 Then
                         End
                     Else
                         tipshow(bt_ok, "Błędne hasło logowania....")
@@ -35,14 +35,14 @@ Public Class login
                     Exit Sub
                 End If
             Else
-                If AplikacjaGT.SzyfrySaRowne(ps, AplikacjaGT.Szyfruj(gt_pass.Text.Trim)) Then
+                If dodatki.SzyfrySaRowne(haslo_zapisane, dodatki.Szyfruj(gt_pass.Text.Trim)) Then
                     ' Form1 receives the encrypted password, never the typed text.
-                    Form1.gt_pass = AplikacjaGT.Szyfruj(gt_pass.Text.Trim)
+                    Form1.gt_pass = dodatki.Szyfruj(gt_pass.Text.Trim)
                     Form1.gt_login = gt_login.Text.Trim
                     Form1.loginok = True
                     Me.Close()
                 Else
-                    If iln > 3 Then
+                    If liczba_prob > 3 Then
                         End
                     Else
                         tipshow(bt_ok, "Błędne hasło logowania....")
