@@ -85,7 +85,7 @@ Public Class konfiguracja
     End Sub
 
     Private Function load_naglowek(ByVal pdm As String, ByVal tempn As Boolean) As Boolean
-        Dim cmd As SqlDataAdapter
+        Dim adapter As SqlDataAdapter
         Dim tab As DataTable
         Dim idn As Int16
         Dim idr As Int16 = 1
@@ -94,10 +94,10 @@ Public Class konfiguracja
         If String.IsNullOrEmpty(pdm.Trim) = False Then
             srv_db = pdm.Trim
 
-            cmd = New SqlDataAdapter("select * from wy_wzDomyslny where wzd_typ=111 and wzd_NazwaKomputera=''", Form1.myConnection)
+            adapter = New SqlDataAdapter("select * from wy_wzDomyslny where wzd_typ=111 and wzd_NazwaKomputera=''", Form1.myConnection)
             tab = New DataTable()
             Try
-                cmd.Fill(tab)
+                adapter.Fill(tab)
                 If tab.Rows.Count = 0 Then
                     MsgBox("Błąd ustawienia odczytu danych nagłówków brak danych")
                     Return False
@@ -107,39 +107,39 @@ Public Class konfiguracja
                 Return False
             End Try
 
-            cmd.Dispose()
+            adapter.Dispose()
             idn = tab.Rows.Item(0)("wzd_WzorzecId")
             tab.Dispose()
 
-            cmd = New SqlDataAdapter("select * from wy_wzorzec where wzw_id=" & idn.ToString.Trim, Form1.myConnection)
+            adapter = New SqlDataAdapter("select * from wy_wzorzec where wzw_id=" & idn.ToString.Trim, Form1.myConnection)
             tab = New DataTable()
             Try
-                cmd.Fill(tab)
+                adapter.Fill(tab)
                 If tab.Rows.Count = 0 Then
                     MsgBox("Błąd ustawienia odczytu danych nagłówków")
                     Return False
                 End If
             Catch ex As Exception
                 MsgBox("Błąd ustawienia odczytu danych nagłówków. Opis błędu: " & ex.Message)
-                cmd.Dispose()
+                adapter.Dispose()
                 Return False
             End Try
 
             If tab.Rows(0)("wzw_NaglowekRaportuId").GetType.ToString = "System.Int32" Then
 
                 idr = tab.Rows.Item(0)("wzw_NaglowekRaportuId")
-                cmd.Dispose()
+                adapter.Dispose()
                 tab.Dispose()
 
-                cmd = New SqlDataAdapter("select wngl_nazwa, wngl_tresc from wy_naglowek where wngl_typnaglowka=1 and wngl_id=" & idr.ToString.Trim, Form1.myConnection)
+                adapter = New SqlDataAdapter("select wngl_nazwa, wngl_tresc from wy_naglowek where wngl_typnaglowka=1 and wngl_id=" & idr.ToString.Trim, Form1.myConnection)
                 wzorce.Clear()
                 Try
-                    cmd.Fill(wzorce)
+                    adapter.Fill(wzorce)
                 Catch ex As Exception
                     MsgBox("Błąd ustawienia odczytu danych nagłówków. Opis błędu: " & ex.Message)
                     Return False
                 End Try
-                cmd.Dispose()
+                adapter.Dispose()
                 zawartosc = If(wzorce.Rows.Count > 0, wzorce.Rows.Item(0)("wngl_Tresc").ToString.Replace(vbCr, ""), "")
             Else
                 zawartosc = ""
@@ -239,55 +239,55 @@ Public Class konfiguracja
         End If
     End Function
 
-    Public Sub ReadConfigKey(ByVal rodzaj1 As Byte)
+    Public Sub ReadConfigKey(ByVal rodzaj As Byte)
         Dim tx_srv As String
         Dim tx_log As String
         Dim tx_has As String
-        Dim exresault As String
+        Dim sprzpdm_txt As String
         Dim nrex() As String
         Dim uq As Int16
         Dim oknipn As Int16
-        Dim dateins As Double
-        Dim ilbit As Byte
-        Dim catod As Boolean = False
+        Dim wersja_bazy As Double
+        Dim tryb As Byte
+        Dim jest_serwer As Boolean = False
         Dim str As String()
-        Dim strc As String
-        Dim strcd As String
+        Dim argument As String
+        Dim sesja As String
         Dim konfiguracja_loc As konfiguracja = Nothing
-        If rodzaj1 = 4 Then
-            ilbit = 0
+        If rodzaj = 4 Then
+            tryb = 0
         Else
-            ilbit = rodzaj1
+            tryb = rodzaj
         End If
         tx_srv = ""
         tx_log = ""
         tx_has = ""
-        If ilbit = 0 Then
+        If tryb = 0 Then
             tx_srv = ReadRegKey(False, "SOFTWARE\\RALSAZA\\SGTW", "srv_name", "").Trim
             tx_log = ReadRegKey(False, "SOFTWARE\\RALSAZA\\SGTW", "srv_login", "").Trim
-            exresault = ReadRegKey(False, "SOFTWARE\\RALSAZA\\SGTW", "sprzpdm", "").Trim
-            Dim exresault2 As String = ReadRegKey(False, "SOFTWARE\\RALSAZA\\SGTW", "sprzcen", "").Trim
+            sprzpdm_txt = ReadRegKey(False, "SOFTWARE\\RALSAZA\\SGTW", "sprzpdm", "").Trim
+            Dim sprzcen_txt As String = ReadRegKey(False, "SOFTWARE\\RALSAZA\\SGTW", "sprzcen", "").Trim
             tx_has = passdecode(ReadRegKey(False, "SOFTWARE\\RALSAZA\\SGTW", "srv_pass", "").Trim)
 
-            If exresault.Trim = "T" Then
+            If sprzpdm_txt.Trim = "T" Then
                 Form1.sprzpdm = True
             Else
                 Form1.sprzpdm = False
             End If
 
-            If exresault2.Trim = "T" Then
+            If sprzcen_txt.Trim = "T" Then
                 Form1.sprzcen = True
             Else
                 Form1.sprzcen = False
             End If
 
             If Environment.GetCommandLineArgs.Length = 2 Then
-                strc = Environment.GetCommandLineArgs.GetValue(1)
+                argument = Environment.GetCommandLineArgs.GetValue(1)
 
-                If Strings.Right(strc, 4) = "TzG3" Then
-                    strcd = hex2str(strc.Substring(0, strc.Length - 4))
-                    If strcd.Trim.Length > 0 Then
-                        str = strcd.Split(Chr(254))
+                If Strings.Right(argument, 4) = "TzG3" Then
+                    sesja = hex2str(argument.Substring(0, argument.Length - 4))
+                    If sesja.Trim.Length > 0 Then
+                        str = sesja.Split(Chr(254))
 
                         Try
                             If IsNumeric(str(0)) Then Form1.com_magid = Val(str(0))
@@ -322,12 +322,12 @@ Public Class konfiguracja
                 tx_log = Form1.com_sqllog
                 tx_srv = Form1.com_sqlsrv
                 tx_has = Form1.com_sqlpass
-                catod = True
+                jest_serwer = True
             Else
                 If tx_log.Length = 0 And tx_srv.Length = 0 And tx_srv.Length = 0 Then
-                    catod = set_param_xml(tx_srv, tx_log, tx_has)
+                    jest_serwer = set_param_xml(tx_srv, tx_log, tx_has)
                 Else
-                    catod = True
+                    jest_serwer = True
                 End If
             End If
         End If
@@ -335,8 +335,8 @@ Public Class konfiguracja
         pdm_idx = 0
         oknipn = 0
 
-        If ilbit = 0 Then
-            If tx_srv.Trim.Length >= 1 And tx_log.Trim.Length >= 1 And catod = True Then
+        If tryb = 0 Then
+            If tx_srv.Trim.Length >= 1 And tx_log.Trim.Length >= 1 And jest_serwer = True Then
                 If podmiot_list(True, tx_srv, tx_log, tx_has) = True Then
                     konfig = 0
                 Else
@@ -507,7 +507,7 @@ Public Class konfiguracja
                 If konfiguracja_loc.pdm.Rows.Count = 0 Or konfiguracja_loc.pdm.CurrentCellAddress.X = -1 Or konfiguracja_loc.pdm.CurrentCellAddress.Y = -1 Then
                     If konfig = 0 Or konfig = 1 Then
                         blad("Nie zaznaczono żadnego podmiotu", Nothing, Nothing, Nothing)
-                        If rodzaj1 = 4 Then
+                        If rodzaj = 4 Then
                             konfiguracja_loc.Dispose()
                             Exit Sub
                         Else
@@ -518,7 +518,7 @@ Public Class konfiguracja
 
             Else
                 If konfig = 0 Or konfig = 1 Then
-                    If rodzaj1 = 4 Then
+                    If rodzaj = 4 Then
                         konfiguracja_loc.Dispose()
                         Exit Sub
                     Else
@@ -529,11 +529,11 @@ Public Class konfiguracja
             End If
         End If
 
-        dateins = Val(Form1.podmioty.Rows.Item(Form1.pdm_idx).Item("pd_Wersja").ToString.Substring(2, 4))
+        wersja_bazy = Val(Form1.podmioty.Rows.Item(Form1.pdm_idx).Item("pd_Wersja").ToString.Substring(2, 4))
         If konfig = 0 Or konfig = 1 Then
-            If dateins <= 100 Then
+            If wersja_bazy <= 100 Then
                 blad("Zbyt stara wersja bazy danych starsza niż 1.10", Nothing, Nothing, Nothing)
-                If rodzaj1 = 4 Then
+                If rodzaj = 4 Then
                     If Form1.com_dll = True Then
                         Exit Sub
                     Else
@@ -658,22 +658,22 @@ Public Class konfiguracja
 
     Public Shared Function ReadRegKey(ByVal HKLM As Boolean, ByVal Rkey As String, ByVal Vkey As String, ByVal DefKey As String) As String
         Dim keynaz As RegistryKey
-        Dim sresault As String = ""
+        Dim wynik As String = ""
         Try
             If (HKLM) Then
                 keynaz = Registry.LocalMachine.OpenSubKey(Rkey, False)
             Else
                 keynaz = Registry.CurrentUser.OpenSubKey(Rkey, False)
             End If
-            sresault = keynaz.GetValue(Vkey, "__!__")
+            wynik = keynaz.GetValue(Vkey, "__!__")
             keynaz.Close()
-            If sresault.Trim = "__!__" Then
+            If wynik.Trim = "__!__" Then
                 WriteRegKey(False, Vkey, DefKey)
-                sresault = ""
+                wynik = ""
             End If
         Catch ex As Exception
         End Try
-        Return sresault
+        Return wynik
     End Function
 
     Public Shared Function CheckRegKey(ByVal HKLM As Boolean, ByVal key As String) As Boolean
@@ -778,7 +778,7 @@ Public Class konfiguracja
     Public Shared Function WriteRegKey(ByVal HKLM As Boolean, ByVal skey As String, ByVal value As String) As Boolean
         Dim keynaz As RegistryKey
         Dim RegKey As RegistryKey
-        Dim resault As Boolean = False
+        Dim wynik As Boolean = False
 
         Try
 
@@ -815,29 +815,29 @@ Public Class konfiguracja
                 keynaz.Close()
 
             End If
-            resault = True
+            wynik = True
         Catch ex As Exception
 
         End Try
-        Return resault
+        Return wynik
     End Function
 
     Private Function podmiot_list(ByVal pokazblad As Boolean, ByVal srvn As String, ByVal srvl As String, ByVal srvh As String) As Boolean
         Dim serwer As SqlConnection
-        Dim sqlokno As SqlDataAdapter
-        Dim podmioty_cmd As New DataTable
+        Dim adapter As SqlDataAdapter
+        Dim bazy As New DataTable
         Dim podmioty2 As New DataTable
-        Dim podmiotrow2 As DataRow
+        Dim baza As DataRow
         Dim nowy_wiersz As DataRow
-        Dim bb As Boolean
+        Dim pierwszy As Boolean
         Dim i1 As Integer
         Dim i2 As Integer
 
         serwer = New SqlConnection("server=" & srvn.Trim & ";" & IIf(srvl.Trim = "winauth", "Integrated Security=SSPI", "uid=" & srvl.Trim & ";pwd=" & srvh.Trim) & ";database=")
         Form1.podmioty.Clear()
-        sqlokno = New SqlDataAdapter("sp_helpdb", serwer)
+        adapter = New SqlDataAdapter("sp_helpdb", serwer)
         Try
-            sqlokno.Fill(podmioty_cmd)
+            adapter.Fill(bazy)
         Catch ex As Exception
             If pokazblad = True Then
                 blad("Błąd ustawienia SQL Servera.", ex, Nothing, Nothing)
@@ -846,14 +846,14 @@ Public Class konfiguracja
         End Try
 
         serwer.Dispose()
-        sqlokno.Dispose()
+        adapter.Dispose()
 
-        bb = True
+        pierwszy = True
         pb1.Show()
         pb1.Value = 0
         i1 = 0
-        i2 = podmioty_cmd.Rows.Count
-        For Each podmiotrow2 In podmioty_cmd.Rows
+        i2 = bazy.Rows.Count
+        For Each baza In bazy.Rows
 
             pb1.Value = Int((i1 / i2) * 100)
             pb1.Update()
@@ -861,24 +861,24 @@ Public Class konfiguracja
 
             podmioty2 = New DataTable()
 
-            serwer = New SqlConnection("server=" & srvn.Trim & ";" & IIf(srvl.Trim = "winauth", "Integrated Security=SSPI", "uid=" & srvl.Trim & ";pwd=" & srvh.Trim) & ";database=" & podmiotrow2(0).ToString.Trim)
-            sqlokno = New SqlDataAdapter("IF EXISTS(SELECT name, value FROM ::fn_listextendedproperty( NULL, NULL, NULL, NULL, NULL, NULL, NULL ) WHERE name = 'inspdm' and convert(sysname, value) = 'true' ) select pd_licEmail, nazwa_podmiotu, adr_Nazwa, adr_NazwaPelna, adr_Adres, adr_Kod, adr_Miejscowosc, pd_NIPUE, adr_nip, pd_TypKsiegowosci, CONVERT(sysname, value) as pd_Wersja from ::fn_listextendedproperty( NULL, NULL, NULL, NULL, NULL, NULL, NULL ),adr__Ewid, pd__podmiot, (select CONVERT(sysname, value) as nazwa_podmiotu from ::fn_listextendedproperty( NULL, NULL, NULL, NULL, NULL, NULL, NULL ) where name='nazwa') as nz  where adr_id=1 and adr_TypAdresu=8 and name='wer' else select '' as pd_licEmail, '' as nazwa_podmiotu, '' as adr_Nazwa, '' as adr_NazwaPelna, '' as adr_Adres, '' as adr_Kod, '' as adr_Miejscowosc, '' as pd_NIPUE, '' as adr_nip, 0 as pd_TypKsiegowosci, '0.00' as pd_Wersja", serwer)
+            serwer = New SqlConnection("server=" & srvn.Trim & ";" & IIf(srvl.Trim = "winauth", "Integrated Security=SSPI", "uid=" & srvl.Trim & ";pwd=" & srvh.Trim) & ";database=" & baza(0).ToString.Trim)
+            adapter = New SqlDataAdapter("IF EXISTS(SELECT name, value FROM ::fn_listextendedproperty( NULL, NULL, NULL, NULL, NULL, NULL, NULL ) WHERE name = 'inspdm' and convert(sysname, value) = 'true' ) select pd_licEmail, nazwa_podmiotu, adr_Nazwa, adr_NazwaPelna, adr_Adres, adr_Kod, adr_Miejscowosc, pd_NIPUE, adr_nip, pd_TypKsiegowosci, CONVERT(sysname, value) as pd_Wersja from ::fn_listextendedproperty( NULL, NULL, NULL, NULL, NULL, NULL, NULL ),adr__Ewid, pd__podmiot, (select CONVERT(sysname, value) as nazwa_podmiotu from ::fn_listextendedproperty( NULL, NULL, NULL, NULL, NULL, NULL, NULL ) where name='nazwa') as nz  where adr_id=1 and adr_TypAdresu=8 and name='wer' else select '' as pd_licEmail, '' as nazwa_podmiotu, '' as adr_Nazwa, '' as adr_NazwaPelna, '' as adr_Adres, '' as adr_Kod, '' as adr_Miejscowosc, '' as pd_NIPUE, '' as adr_nip, 0 as pd_TypKsiegowosci, '0.00' as pd_Wersja", serwer)
             Dim ublad As Boolean = False
             Try
-                sqlokno.Fill(podmioty2)
+                adapter.Fill(podmioty2)
             Catch ex As Exception
                 ublad = True
             End Try
             SqlConnection.ClearPool(serwer)
-            sqlokno.Dispose()
+            adapter.Dispose()
             serwer.Dispose()
 
             If ublad = False Then
                 If podmioty2.Rows.Count >= 1 Then
                     If podmioty2.Rows.Item(0)("pd_Wersja").ToString.Trim <> "0.00" Then
-                        If bb = True Then
+                        If pierwszy = True Then
                             Form1.podmioty = podmioty2
-                            bb = False
+                            pierwszy = False
                         Else
                             Try
                                 nowy_wiersz = Form1.podmioty.NewRow()
@@ -889,7 +889,7 @@ Public Class konfiguracja
                                 Continue For
                             End Try
                         End If
-                        Form1.podmioty.Rows.Item(Form1.podmioty.Rows.Count - 1).Item("pd_licEmail") = podmiotrow2(0)
+                        Form1.podmioty.Rows.Item(Form1.podmioty.Rows.Count - 1).Item("pd_licEmail") = baza(0)
                     End If
                 End If
             End If
