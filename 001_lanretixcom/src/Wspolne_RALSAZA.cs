@@ -22,8 +22,8 @@ namespace lanretix_com
         /// </summary>
         public static string blad(string opis_par, Exception ex = null, SqlConnection mycon = null, string db = null)
         {
-            string temp = "";
-            bool temp1 = true;
+            string tekst = "";
+            bool szczegoly = true;
 
             // With a null message no dialog is shown and an empty string is returned.
             if (opis_par != null)
@@ -33,19 +33,19 @@ namespace lanretix_com
                 if (opis_par.Length > 1 && Microsoft.VisualBasic.Strings.Left(opis_par, 1) == "~")
                 {
                     opis_par = opis_par.Substring(1);
-                    temp1 = false;
+                    szczegoly = false;
                 }
 
-                temp = blad_opis(opis_par, ex, mycon, db, temp1);
-                Interaction.MsgBox(temp, Microsoft.VisualBasic.MsgBoxStyle.Critical, "Faktura Wewnętrzna dla Subiekt GT".Replace("_", " ").Trim());
+                tekst = blad_opis(opis_par, ex, mycon, db, szczegoly);
+                Interaction.MsgBox(tekst, Microsoft.VisualBasic.MsgBoxStyle.Critical, "Faktura Wewnętrzna dla Subiekt GT");
             }
 
-            return temp;
+            return tekst;
         }
 
         public static void info(string opis_par)
         {
-            Interaction.MsgBox(opis_par, Microsoft.VisualBasic.MsgBoxStyle.Information, "Faktura Wewnętrzna dla Subiekt GT".Replace("_", " ").Trim());
+            Interaction.MsgBox(opis_par, Microsoft.VisualBasic.MsgBoxStyle.Information, "Faktura Wewnętrzna dla Subiekt GT");
         }
     }
 }
