@@ -7,7 +7,7 @@ Partial Public Class Form1
         ' Export stops when the grid is empty or has no current cell. Or does not short-circuit,
         ' so all three parts are evaluated.
         If dane.Rows.Count = 0 Or dane.CurrentCellAddress.X = -1 Or dane.CurrentCellAddress.Y = -1 Then
-            ToolTip1.Show("Nie zaznaczono" & Chr(13) & Chr(10) & "żadnej faktury", Me, 50, 150, 5000)
+            ToolTip1.Show("Nie zaznaczono" & vbCrLf & "żadnej faktury", Me, 50, 150, 5000)
             Exit Sub
         End If
         Dim nr_ids As Integer, rk_dokument As DataRow, nrf2 As Kurs, dolina As String, txt_slownie As String
@@ -90,7 +90,7 @@ Partial Public Class Form1
                         ' Carriage returns are removed and line feeds kept, because Excel breaks
                         ' lines inside a cell on line feeds.
                         arkusz1.Range("A1:E7").Merge()
-                        arkusz1.Range("A1").Value = tx_naglowek_txt.Replace(Chr(13), "")
+                        arkusz1.Range("A1").Value = tx_naglowek_txt.Replace(vbCr, "")
                         ' ColorIndex 15 is the grey label fill and 2 is white in the default
                         ' palette.
                         arkusz1.Range("H1:K1").Interior.ColorIndex = 15
@@ -147,13 +147,13 @@ Partial Public Class Form1
                         ' exist.
                         If sprzpdm = True Then
                             arkusz1.Range("B12").Value = "Sprzedawca:"
-                            arkusz1.Range("B13").Value = tx_nazwa.Trim.Replace(Chr(13), "")
-                            arkusz1.Range("B15").Value = tx_ulica.Trim.Replace(Chr(13), "")
+                            arkusz1.Range("B13").Value = tx_nazwa.Trim.Replace(vbCr, "")
+                            arkusz1.Range("B15").Value = tx_ulica.Trim.Replace(vbCr, "")
                             arkusz1.Range("B16").Value = tx_kod.Trim & " " & tx_miasto.Trim
                             arkusz1.Range("B17").Value = "NIP: " & tx_nip.Trim
                         Else
                             arkusz1.Range("B12").Value = "Sprzedawca:"
-                            arkusz1.Range("B13").Value = adres.Rows(0).Item("adrh_NazwaPelna").ToString.Replace(Chr(13), "")
+                            arkusz1.Range("B13").Value = adres.Rows(0).Item("adrh_NazwaPelna").ToString.Replace(vbCr, "")
                             arkusz1.Range("B15").Value = adres.Rows(0).Item("adrh_adres").ToString.Trim
                             arkusz1.Range("B16").Value = adres.Rows(0).Item("adrh_kod").ToString.Trim & " " & adres.Rows(0).Item("adrh_miejscowosc").ToString.Trim
                             arkusz1.Range("B17").Value = "NIP: " & adres.Rows(0).Item("adrh_nip").ToString.Trim
@@ -167,8 +167,8 @@ Partial Public Class Form1
                         arkusz1.Range("E12").Interior.ColorIndex = 15
                         arkusz1.Range("E12").HorizontalAlignment = -4108
                         arkusz1.Range("E12").Value = "Nabywca:"
-                        arkusz1.Range("E13").Value = tx_nazwa.Trim.Replace(Chr(13), "")
-                        arkusz1.Range("E15").Value = tx_ulica.Trim.Replace(Chr(13), "")
+                        arkusz1.Range("E13").Value = tx_nazwa.Trim.Replace(vbCr, "")
+                        arkusz1.Range("E15").Value = tx_ulica.Trim.Replace(vbCr, "")
                         arkusz1.Range("E16").Value = tx_kod.Trim & " " & tx_miasto.Trim
                         arkusz1.Range("E17").Value = "NIP: " & tx_nip.Trim
                         arkusz1.Range("J19:K19").Merge()
@@ -403,7 +403,7 @@ Partial Public Class Form1
                         ' The message depends on whether the failure happened while starting Excel
                         ' or while writing data.
                         If wyjatek = True Then
-                            MsgBox("Błąd uruchamiania Excela. Może to być spowodowane brakiem zainstalowanego Excela" & Chr(13) & "lub jego nieodpowiednią wersją. Obsługiwane wersje to:" & Chr(13) & "Excel XP/2003/2007. Program nie działa z OpenOffice." & Chr(13) & Chr(13) & Chr(13) & "Opis błędu: " & ex.ToString)
+                            MsgBox("Błąd uruchamiania Excela. Może to być spowodowane brakiem zainstalowanego Excela" & vbCr & "lub jego nieodpowiednią wersją. Obsługiwane wersje to:" & vbCr & "Excel XP/2003/2007. Program nie działa z OpenOffice." & vbCr & vbCr & vbCr & "Opis błędu: " & ex.ToString)
                         Else
                             MsgBox("Błąd przenoszenia danych do Excel. Opis błędu: " & ex.ToString)
                         End If

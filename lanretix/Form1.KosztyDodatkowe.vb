@@ -279,7 +279,7 @@ Partial Public Class Form1
         Dim path As String
         ' Quote characters are stripped from the executable path before its folder is taken. If no
         ' folder results, the current directory is used.
-        path = System.IO.Path.GetDirectoryName(System.Environment.GetCommandLineArgs()(0).Replace(Chr(34), "").Trim())
+        path = System.IO.Path.GetDirectoryName(System.Environment.GetCommandLineArgs()(0).Replace(ControlChars.Quote, "").Trim())
         If String.IsNullOrEmpty(path) Then
             path = System.Environment.CurrentDirectory
         End If

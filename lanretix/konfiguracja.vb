@@ -986,7 +986,7 @@ Public Class konfiguracja
     End Sub
 
     Private Sub pdm_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles pdm.KeyDown
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             If konfig = 0 Or konfig = 1 Then
                 If pdm.Rows.Count = 0 Or pdm.CurrentCellAddress.X = -1 Or pdm.CurrentCellAddress.Y = -1 Then
                     ToolTip1.Show("Nie zaznaczono" & vbCrLf & "żadnego podmiotu", Me, 50, 150, 1)
